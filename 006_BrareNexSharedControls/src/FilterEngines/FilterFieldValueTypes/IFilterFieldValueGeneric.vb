@@ -1,0 +1,16 @@
+Namespace FilterEngines.FilterFieldValueTypes
+Friend Interface IFilterFieldValueGeneric
+
+  'Properties
+  Property Value1() As Object
+  ''' <summary>
+  ''' Values are untyped Object, and DataType gives the SQL type they are read as.
+  ''' </summary>
+  Property Value2() As Object
+  ReadOnly Property DataType() As SqlDbType
+
+  'Methods
+  Sub RemoveMe()
+
+End Interface
+End Namespace

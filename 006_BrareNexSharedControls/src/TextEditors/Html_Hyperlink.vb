@@ -1,0 +1,81 @@
+Namespace TextEditors
+Public Class Html_Hyperlink
+    Public Sub New()
+        InitializeComponent()
+        ' Empty code means "Default": the Hyperlink getter then writes no target attribute.
+        cboTarget.Items.Add("", "Default", -1)
+        cboTarget.Items.Add("_blank", "New Window", -1)
+        cboTarget.SelectedIndex = 0
+    End Sub
+
+    Private Sub txtAddress_TextChanged(sender As System.Object, e As System.EventArgs) Handles txtAddress.TextChanged
+        If txtDisplayText.OriginalText = "" Then
+            txtDisplayText.Text = txtAddress.Text
+        End If
+    End Sub
+
+    Public Property Hyperlink As String
+        Get
+            Dim html As String = "<a href=""" & txtAddress.Text.Trim & """"
+            If cboTarget.SelectedItem.Code <> "" Then
+                html += " target = """ & cboTarget.SelectedItem.Code & """"
+            End If
+            If txtTooltip.Text.Trim <> "" Then
+                ' Double quotes become single quotes so the tooltip cannot close the title
+                ' attribute early.
+                html += " title=""" & txtTooltip.Text.Replace("""", "'") & """"
+            End If
+            ' Reading Hyperlink has a side effect: a blank display text box is filled with the
+            ' trimmed address.
+            If txtDisplayText.Text.Trim = "" Then
+                txtDisplayText.Text = txtAddress.Text.Trim
+            End If
+            html += ">" & txtDisplayText.Text & "</a>"
+            Return html
+        End Get
+        Set(value As String)
+            ' Only the text between the first ">" and the next "</" is kept, and it goes into the
+            ' address box. For example, "<a href=""x"">Home</a>" gives "Home". Without a "</"
+            ' after that ">", Substring throws.
+            value = value.Trim
+            Dim pos As Integer = value.IndexOf(">") + 1
+            Dim item As String = value.Substring(pos)
+            pos = item.IndexOf("</")
+            txtAddress.SetValue(item.Substring(0, pos))
+        End Set
+    End Property
+
+    Private Sub btnOk_Click(sender As System.Object, e As System.EventArgs) Handles btnOk.Click
+        DialogResult = DialogResult.OK
+        Me.Hide()
+    End Sub
+
+    Private Sub btnCancel_Click(sender As System.Object, e As System.EventArgs) Handles btnCancel.Click
+        DialogResult = DialogResult.Cancel
+        Me.Hide()
+    End Sub
+
+    ''' <summary>
+    ''' Closing from the title bar hides the form instead, so PromptForLink can still read Hyperlink
+    ''' after ShowDialog returns.
+    ''' </summary>
+    Private Sub Html_Hyperlink_FormClosing(sender As System.Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        If e.CloseReason = CloseReason.UserClosing Then
+            e.Cancel = True
+            btnCancel_Click(Nothing, Nothing)
+        End If
+    End Sub
+
+    Public Shared Function PromptForLink(Optional ByVal strOldLink As String = "") As String
+        Dim dlg As New Html_Hyperlink
+        Dim link As String = ""
+        If strOldLink.Trim <> "" Then dlg.Hyperlink = strOldLink
+        If dlg.ShowDialog = Windows.Forms.DialogResult.OK Then link = dlg.Hyperlink
+        dlg.Close()
+        dlg = Nothing
+        Return link
+
+    End Function
+
+End Class
+End Namespace

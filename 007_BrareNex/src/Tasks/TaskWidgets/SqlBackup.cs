@@ -1,0 +1,67 @@
+using BrareNex.ActionWidgets;
+using BrareNex.Common.Extensions;
+using System;
+using System.Data;
+
+namespace BrareNex.Tasks.TaskWidgets
+{
+    [Serializable()]
+    public class SqlBackup : ActionWidgets.SqlBackup, IActionTask
+    {
+        [NonSerialized]
+        private TaskArgs CurrentArgs = null;
+
+        public Result Execute(TaskArgs args)
+        {
+            try
+            {
+                CurrentArgs = args;
+                return Execute();
+            }
+            catch (Exception ex)
+            {
+                throw ex;
+            }
+            finally
+            {
+                CurrentArgs = null;
+            }
+        }
+
+        protected override bool Progress(int Percent, string Message, TaskStatusEnum Status = TaskStatusEnum.Executing)
+        {
+            bool rv = base.Progress(Percent, Message, Status);
+            CurrentArgs.TaskList.TaskExecuting(this, new Result(this, Status, Percent, Message));
+            return rv;
+        }
+
+
+        public void FromDataRow(AgentContext Context, DataRow Row)
+        {
+            DataConnection = Row["Param1"].ToString();
+            DatabaseList = Row["Param2"].ToString().Split(new string[] {"\r\n"}, StringSplitOptions.RemoveEmptyEntries);
+            TargetFilename = Row["Param3"].ToString();
+
+            if(Row.Table.Columns["Param5"] != null)
+            {
+                FilenameSuffix = Row["Param5"].ToString();
+                AlternativeTempFolder = Row["Param6"].ToString();
+            }
+
+
+        }
+
+        public void ToDataRow(AgentContext Context, DataRow Row)
+        {
+            Row["Param1"] = DataConnection;
+            Row["Param2"] = DatabaseList.ToString("\r\n");
+            Row["Param3"] = TargetFilename;
+
+            if(Row.Table.Columns["Param5"] != null)
+            {
+                Row["Param5"] = FilenameSuffix;
+                Row["Param6"] = AlternativeTempFolder;
+            }
+        }
+    }
+}
