@@ -1,0 +1,47 @@
+#!/usr/bin/env bash
+# The test command: installs what a clean Debian machine lacks, builds every project and runs all tests under Mono.
+set -uo pipefail
+cd "$(dirname "$0")"
+export MONO_IOMAP=all DOTNET_CLI_TELEMETRY_OPTOUT=1 DOTNET_NOLOGO=1
+
+# Debian packages the build and the tests need.
+APT_PACKAGES="mono-complete xvfb xauth"
+missing=""
+for p in $APT_PACKAGES; do dpkg -s "$p" >/dev/null 2>&1 || missing="$missing $p"; done
+if [ -n "$missing" ]; then
+  apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq $missing >/dev/null || exit 1
+fi
+
+# Projects in build order (the parts, then the programs, then the tests).
+PROJECTS=(
+)
+TESTS=(
+)
+
+for p in "${PROJECTS[@]}" "${TESTS[@]}"; do
+  echo "== build $p"
+  dotnet build "$p" -c Release -nologo -v q -clp:ErrorsOnly || exit 1
+done
+
+# Windows and controls need an X display.
+if [ -z "${DISPLAY:-}" ]; then
+  Xvfb :99 -screen 0 1280x1024x24 >/dev/null 2>&1 & XVFB=$!
+  export DISPLAY=:99; sleep 1
+fi
+
+RUNNER="$(dotnet nuget locals global-packages -l | sed 's/^[^:]*: *//')/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
+total=0; failed=0; rc=0
+for p in "${TESTS[@]}"; do
+  name="$(basename "${p%.*}")"
+  dll="$(dirname "$p")/bin/Release/net48/$name.dll"
+  out="$(mono "$RUNNER" "$dll" -parallel none -noshadow 2>&1)"; r=$?
+  echo "$out"
+  line="$(echo "$out" | grep -E 'Total: [0-9]+' | tail -1)"
+  t=$(echo "$line" | sed -E 's/.*Total: ([0-9]+).*/\1/'); f=$(echo "$line" | sed -E 's/.*Failed: ([0-9]+).*/\1/')
+  e=$(echo "$line" | sed -E 's/.*Errors: ([0-9]+).*/\1/')
+  total=$((total + ${t:-0})); failed=$((failed + ${f:-0} + ${e:-0}))
+  [ $r -ne 0 ] || [ -z "$line" ] && rc=1
+done
+[ -n "${XVFB:-}" ] && kill "$XVFB" 2>/dev/null
+echo "$((total - failed)) passed, $failed failed"
+exit $rc
