@@ -14,6 +14,8 @@ fi
 
 # Projects in build order (the parts, then the programs, then the tests).
 PROJECTS=(
+  002_BrareNex/src/BrareNex.csproj
+  stubs/DevComponents/DotNetBar/DevComponents.DotNetBar2.csproj
 )
 TESTS=(
 )

@@ -17,6 +17,10 @@ namespace BrareNex.Common
             None = 0,
             CSV_Comma = 1,
             CSV_Tab = 2,
+            /// <summary>Plain text lines in LogFilename.</summary>
+            TargetFile = 3,
+            /// <summary>Plain text lines on standard output.</summary>
+            ConsoleOutput = 4,
             XML_File = 5,
             SQL_Server = 10,
         }
@@ -24,6 +28,7 @@ namespace BrareNex.Common
         public enum LogResultEnum : byte
         {
             Info = 0,
+            Information = Info,
             Success = 10,
             Warning = 20,
             Error = 21,
@@ -50,7 +55,7 @@ namespace BrareNex.Common
         //============================== Methods ==============================//
         #region [ Methods ]
         public bool IsSilent { get; set; } = true;
-        public bool IsValid() { return (LogTarget != LogTargetEnum.None && (LogFilename != "" || (SqlConnectionString != "" && SqlTableName != ""))); }
+        public bool IsValid() { return (LogTarget != LogTargetEnum.None && (LogTarget == LogTargetEnum.ConsoleOutput || LogFilename != "" || (SqlConnectionString != "" && SqlTableName != ""))); }
 
         public LogWriter() { }
 
@@ -101,13 +106,21 @@ namespace BrareNex.Common
                     }
                 }
                 #endregion[ SQL ]
+                else if (LogTarget == LogTargetEnum.ConsoleOutput)
+                {
+                    Console.WriteLine(PlainLine(Result, DataRecord, Msg));
+                }
                 else
                 {
                     if (LogFilename.Trim() != "")
                     {
                         CheckLogFileSize();
 
-                        if (LogTarget == LogTargetEnum.XML_File)
+                        if (LogTarget == LogTargetEnum.TargetFile)
+                        {
+                            System.IO.File.AppendAllLines(LogFilename, new[] { PlainLine(Result, DataRecord, Msg) });
+                        }
+                        else if (LogTarget == LogTargetEnum.XML_File)
                         {
                             DataTable dt = new DataTable("BrareNex.DataManager.Log");
 
@@ -116,7 +129,7 @@ namespace BrareNex.Common
                             dt.Columns.Add("DataRecord", typeof(string));
                             dt.Columns.Add("Message", typeof(string));
 
-                            if (File.Exists(LogFilename))
+                            if (System.IO.File.Exists(LogFilename))
                             {
                                 dt.ReadXml(LogFilename);
                             }
@@ -129,7 +142,7 @@ namespace BrareNex.Common
                             string sep = (LogTarget == LogTargetEnum.CSV_Tab) ? "\t" : ",";
                             List<string> Output = new List<string>();
 
-                            if (!File.Exists(LogFilename))
+                            if (!System.IO.File.Exists(LogFilename))
                             {
                                 /* ^- header row */
                                 Output.Add(String.Format("Date / Time{0}Result{0}Data{0}Message", sep));
@@ -137,11 +150,11 @@ namespace BrareNex.Common
                             Output.Add(String.Format("{1}{0}{2}{0}{3}{0}{4}",
                                                 sep,
                                                 DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss"),
-                                                DataRecord,
                                                 Result,
+                                                DataRecord,
                                                 Msg.Replace(sep, "")
                                                 ));
-                            File.AppendAllLines(LogFilename, Output);
+                            System.IO.File.AppendAllLines(LogFilename, Output);
                         }
                     }
                 }
@@ -158,17 +171,22 @@ namespace BrareNex.Common
             if (!IsSilent && Result == LogResultEnum.Error) { throw new Exception(Msg); }
         }
 
+        private static string PlainLine(string Result, string DataRecord, string Msg)
+        {
+            return String.Format("{0:yyyy-MM-dd HH:mm:ss}\t{1}\t{2}\t{3}", DateTime.Now, Result, DataRecord, Msg);
+        }
+
         private void CheckLogFileSize()
         {
-            if (File.Exists(LogFilename) && MaxFileSize > 0)
+            if (System.IO.File.Exists(LogFilename) && MaxFileSize > 0)
             {
                 FileInfo fi = new FileInfo(LogFilename);
                 if (((fi.Length / 1024) > MaxFileSize))
                 {
                     try
                     {
-                        if (File.Exists(LogFilename + ".bak")) { File.Delete(LogFilename + ".bak"); }
-                        File.Move(LogFilename, LogFilename + ".bak");
+                        if (System.IO.File.Exists(LogFilename + ".bak")) { System.IO.File.Delete(LogFilename + ".bak"); }
+                        System.IO.File.Move(LogFilename, LogFilename + ".bak");
                     }
                     catch (Exception) { }
                 }

@@ -31,6 +31,16 @@ namespace BrareNex.Libraries
         public Common.LookupValue Category { get; set; } = new Common.LookupValue();
 
         /// <summary>
+        /// Gets or sets the ID of the document category (Category.ID)
+        /// </summary>
+        public short CategoryID { get => (short)Category.ID; set => Category.ID = value; }
+
+        /// <summary>
+        /// Gets or sets the identifier of the document type
+        /// </summary>
+        public short DocumentTypeID { get; set; } = 0;
+
+        /// <summary>
         /// Gets or sets the document status
         /// </summary>
         public byte StatusID { get; set; } = 0;

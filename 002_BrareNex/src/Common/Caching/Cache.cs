@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Data;
 using System.Linq;
-using BrareNex.Common.Collections;
 using BrareNex.Common.Data;
 using BrareNex.Common.Extensions;
 using BrareNex.Common.Helpers;

@@ -46,6 +46,32 @@ namespace BrareNex.Common.Caching
         public override void RefreshKeys()
         {
             Keys = new KeyedCollection<string, LookupRequest>();
+            // Each cached table is a file of its own, so the keys are read back from the files.
+            foreach (var FileName in Directory.GetFiles(FolderName, "*.cache"))
+                Keys.Add(Compressor.Extract<LookupRequest>(FileName));
+        }
+
+        private string GetCacheFile(string Key)
+        {
+            return Path.Combine(FolderName, System.BitConverter.ToString(Encryption.HashMD5(Key)).Replace("-", "") + ".cache");
+        }
+
+        protected override bool Remove(string Key)
+        {
+            Keys.Remove(Key);
+            if (!File.Exists(GetCacheFile(Key))) return false;
+            File.Delete(GetCacheFile(Key));
+            return true;
+        }
+
+        protected override LookupRequest Get(string Key)
+        {
+            return Compressor.Extract<LookupRequest>(GetCacheFile(Key));
+        }
+
+        protected override void AddToCache(LookupRequest Req)
+        {
+            Compressor.Compress(Req, GetCacheFile(Req.KeyForCache), 9);
         }
     }
 }

@@ -8,6 +8,8 @@ namespace BrareNex.Common.Data
         Equals = 0,
         Like = 1,
         In = 2,
+        Greater_Equal = 3,
+        Less_Equal = 4,
         Greater_Than = 5,
         Less_Than = 6,
         Between = 7,

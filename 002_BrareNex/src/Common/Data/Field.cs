@@ -103,7 +103,7 @@ namespace BrareNex.Common.Data {
         /// <summary>
         /// Initialises / Sets what the Null Behaviour should be.
         /// </summary>
-        public Field initNullable(bool AllowNull, string NullValueText) {
+        public Field initNullable(bool AllowNull, string NullValueText = "") {
             // Removes before adding so that Allow_Null appears at most once in Options.
             if (Options.Contains(FieldOptionEnum.Allow_Null)) { Options.Remove(FieldOptionEnum.Allow_Null); }
             if (AllowNull) { Options.Add(FieldOptionEnum.Allow_Null); }

@@ -16,6 +16,18 @@ namespace BrareNex.Common.Data
         FilterEngine_Required = 31,
         FilterEngine_Secure = 32,
         Value_Filter_Allowed = 100,
-        Value_Filter_Required = 101
+        Value_Filter_Required = 101,
+
+        // Names the callers use for the members above.
+        IsPrimaryKey = Primary_Key,
+        GenerateNewValueOnInsert = Generate_New_Value,
+        BoundImportTable = Importable,
+        DoNOTDisplay = Hidden,
+        HasSecurity = FilterEngine_Secure,
+
+        // Filter engine: -1 stands for "no value" when nothing is checked; values are checked for access; shown by default.
+        Standard_AllowNull_NotChecked = 33,
+        Standard_ValueAccessCheck = 34,
+        In = 35
     }
 }

@@ -4,7 +4,6 @@ using System.Collections.Generic;
 using BrareNex.Libraries;
 using BrareNex.Common.Extensions;
 using BrareNex.Common.Data;
-using BrareNex.Common.Collections;
 
 namespace BrareNex.Common.ManagerForms
 {

@@ -8,6 +8,14 @@ namespace BrareNex.Common.ManagerForms
         Standard_Checkbox = 1,
         Input_Control = 2,
         Advanced = 3,
-        Specialised = 5
+        /// <summary>Text filter on the description field of a lookup.</summary>
+        Descriptive = 4,
+        Specialised = 5,
+
+        // Names the server handler and the shared controls use for the members above.
+        ColumnPair = Standard_Checkbox,
+        StandardLookup = Standard_Checkbox,
+        AdvancedLookup = Advanced,
+        Custom = Specialised
     }
 }

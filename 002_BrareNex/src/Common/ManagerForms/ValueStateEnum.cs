@@ -8,7 +8,13 @@ namespace BrareNex.Common.ManagerForms
         Internal = 100,
         Normal = 0,
         Custom = 1,
+        /// <summary>Visible value that the user can edit (IsVisible takes every state up to this one).</summary>
+        UserEditable = 2,
         Hidden = 7,
-        Denied = 20
+        Denied = 20,
+
+        // Names the shared controls use for the members above.
+        Active = Normal,
+        NoAccess = Denied
     }
 }

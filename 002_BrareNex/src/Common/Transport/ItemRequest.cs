@@ -42,5 +42,7 @@ namespace BrareNex.Common.Transport
             LookupRequests.Add(NewLookup);
             return NewLookup;
         }
+
+        public Compressed<ItemRequest> Compress(bool Compress = true) { return new Compressed<ItemRequest>(this, Compress); }
     }
 }

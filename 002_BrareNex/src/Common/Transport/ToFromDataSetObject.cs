@@ -33,7 +33,7 @@ namespace BrareNex.Common.Transport
         {
             try
             {
-                if (!File.Exists(Filename)) throw new FileNotFoundException();
+                if (!System.IO.File.Exists(Filename)) throw new FileNotFoundException();
                 DataSet ds = ToDataSet(false);
                 ds.ReadXml(Filename);
                 LoadFrom(ds);

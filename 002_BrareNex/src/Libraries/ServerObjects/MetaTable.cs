@@ -1,10 +1,8 @@
 using BrareNex.Common;
 using BrareNex.Common.Collections;
 using BrareNex.Common.Data;
-using BrareNex.Common.ExcelHandling;
 using BrareNex.Common.Extensions;
 using BrareNex.Common.ManagerForms;
-using BrareNex.Common.TableAccess;
 using System;
 using System.Collections.Generic;
 using System.Data;
