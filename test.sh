@@ -5,7 +5,7 @@ cd "$(dirname "$0")"
 export MONO_IOMAP=all DOTNET_CLI_TELEMETRY_OPTOUT=1 DOTNET_NOLOGO=1
 
 # Debian packages the build and the tests need.
-APT_PACKAGES="mono-complete xvfb xauth"
+APT_PACKAGES="mono-complete xvfb xauth python3-aiosmtpd"
 missing=""
 for p in $APT_PACKAGES; do dpkg -s "$p" >/dev/null 2>&1 || missing="$missing $p"; done
 if [ -n "$missing" ]; then
@@ -15,9 +15,11 @@ fi
 # Projects in build order (the parts, then the programs, then the tests).
 PROJECTS=(
   002_BrareNex/src/BrareNex.csproj
+  001_BrareNexLibraries/src/BrareNexLibraries.vbproj
   stubs/DevComponents/DotNetBar/DevComponents.DotNetBar2.csproj
 )
 TESTS=(
+  tests/BrareNexLibraries.Tests/BrareNexLibraries.Tests.vbproj
 )
 
 for p in "${PROJECTS[@]}" "${TESTS[@]}"; do

@@ -29,7 +29,7 @@ Public Module CommonMod1
 #Region "Generate"
 
     <Extension()>
-    Public Function Generate(Source As TransportObjects.ITaggableObject, SourceText As String, _
+    Public Function Generate(Source As ITaggableObject, SourceText As String, _
                              Optional ByVal AdditionalTags As List(Of DataFieldBase) = Nothing, _
                              Optional OnFieldNotFound_SetDefault As Boolean = True, _
                              Optional DefaultValueSep As String = ";", _

@@ -40,7 +40,7 @@ Public Module CommonMod_Collections
   <System.Runtime.CompilerServices.Extension()>
   Public Function IndexOf(ByVal Source As IEnumerable(Of IIndexableObject), Key As String, Optional KeyType As Object = Nothing) As Integer
     For i As Integer = 0 To Source.Count - 1
-      If (Source(i)(KeyType) = Key) Then Return i
+      If (Source(i).Key(KeyType) = Key) Then Return i
     Next
     Return -1
   End Function
@@ -89,7 +89,7 @@ Public Module CommonMod_Collections
   Public Function GetKeys_AsList(ByVal Source As IEnumerable(Of IIndexableObject), Optional KeyType As Object = Nothing, Optional UniqueOnly As Boolean = False) As List(Of String)
     Dim Res As New List(Of String)
     For i As Integer = 0 To Source.Count - 1
-      Dim mKey As String = Source(i)(KeyType)
+      Dim mKey As String = Source(i).Key(KeyType)
       If Not UniqueOnly OrElse Not Res.Contains(mKey) Then
         Res.Add(mKey)
       End If

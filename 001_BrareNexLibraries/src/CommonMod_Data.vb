@@ -565,6 +565,23 @@ Public Module CommonMod_Data
         Return dTable
     End Function
 
+    ' *******************************************************************************
+    ' *  ReadExcel
+    ' *  Reads one sheet of an Excel file (the first when SheetName is blank) into Source
+    ' *******************************************************************************
+    Public Sub ReadExcel(Source As DataTable, Filename As String, Optional SheetName As String = "")
+        Dim ExcelApp As New ExcelEngine()
+        Try
+            Dim xlsVersion As ExcelVersion = If(Filename.ToLower.Trim.EndsWith(".xlsx"), ExcelVersion.Excel2007, ExcelVersion.Excel97to2003)
+            Dim xlBook As IWorkbook = ExcelApp.Excel.Workbooks.Open(Filename, xlsVersion)
+            Dim xlSheet As IWorksheet = If(SheetName = "", xlBook.Worksheets(0), xlBook.Worksheets(SheetName))
+            Source.Merge(xlSheet.ToDataTable())
+            xlBook.Close(False)
+        Finally
+            ExcelApp.Dispose()
+        End Try
+    End Sub
+
 #End Region
 
 #Region " Other convertors "

@@ -35,10 +35,12 @@ Public Module CommonMod_Types
     ''' <summary>
     ''' IIf evaluates both values and returns Object, so True gives 1 and False gives 0 by default.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Function ToNumericValue(Source As Boolean, Optional TrueValue As Object = 1, Optional FalseValue As Object = 0) As Object
         Return IIf(Source, TrueValue, FalseValue)
     End Function
 
+    <System.Runtime.CompilerServices.Extension>
     Public Function ToValue(Of T)(Source As Boolean, TrueValue As T, FalseValue As T) As T
         ' The Object result of IIf is converted back to T.
         Return IIf(Source, TrueValue, FalseValue)

@@ -48,6 +48,7 @@ Public Class Compression
       writer = New StreamWriter(target)
       writer.Write(strValue)
       writer.Flush()
+      target.Close()
       Return stream.ToArray
     Catch ex As Exception
       Throw ex
@@ -114,6 +115,7 @@ Public Class Compression
     Try
       gzo = New C1ZStreamWriter(stream, _CompressionLevel)
       bf.Serialize(gzo, Obj)
+      gzo.Close()
       Return stream.ToArray()
     Catch ex As Exception
       Throw ex
@@ -140,6 +142,7 @@ Public Class Compression
       fs = New FileStream(FN, FileMode.Create)
       gzo = New C1ZStreamWriter(fs, _CompressionLevel)
       bf.Serialize(gzo, Obj)
+      gzo.Close()
     Catch ex As Exception
       Throw ex
     Finally
@@ -309,6 +312,7 @@ Public Class Compression
       fs = New FileStream(FN, FileMode.Open, FileAccess.Read)
       target = New C1ZStreamWriter(stream, _CompressionLevel)
       StreamCopy(target, fs)
+      target.Close()
       Return stream.ToArray
     Catch ex As Exception
       Throw ex

@@ -163,7 +163,7 @@ Imports BrareNex.Common.Extensions
         Me.EnforceDataTypeOnValue = Src.EnforceDataTypeOnValue
         Me.LookupTableNo = Src.LookupTableNo
         Me.LookupFieldName = Src.LookupFieldName
-        Me.CanImport = Src.Options.Contains(Common.Data.FieldOptionEnum.boundimporttable)
+        Me.CanImport = Src.Options.Contains(Common.Data.FieldOptionEnum.Importable)
         ' The value is set last, after EnforceDataTypeOnValue and the type have been copied from
         ' the source.
         Me.Value = Src.Value

@@ -66,7 +66,7 @@ Public Class PRCrypto
             CharList.Insert(0, KeyArr(x))
         Next
 
-        Return FormatStr("{0}", CType(CommonMod_Text.ToString(CharList, "", "", "", "", "", ""), String))
+        Return FormatStr("{0}", CType(StringExt.ToString(CharList, "", "", "", "", "", ""), String))
     End Function
 
     Private Function JunkChars(ByVal Chars As String, ByVal NoChars As Integer) As List(Of String)
@@ -86,7 +86,7 @@ Public Class PRCrypto
         'Returns Value encrypted with Key.
 
         Dim ActiveChars As String = GenerateChars(Key)
-        Dim StaticChars As String = CommonMod_Text.ToString(GenerateChars(True), "", "", "", "", "", "")
+        Dim StaticChars As String = StringExt.ToString(GenerateChars(True), "", "", "", "", "", "")
         Dim Code As List(Of String) = Nothing
 
         If _MaxLength = 0 Then
@@ -120,13 +120,13 @@ Public Class PRCrypto
 
         Code.Add(ActiveChars(Value.Length * 2))
 
-        Return CommonMod_Text.ToString(Code, "", "", "", "", "", "")
+        Return StringExt.ToString(Code, "", "", "", "", "", "")
 
     End Function
 
     Friend Function Decrypt(ByVal Key As String, ByVal CodedValue As String) As String
         Dim ActiveChars As String = GenerateChars(Key)
-        Dim StaticChars As String = CommonMod_Text.ToString(GenerateChars(True), "", "", "", "", "", "")
+        Dim StaticChars As String = StringExt.ToString(GenerateChars(True), "", "", "", "", "", "")
 
         Dim x As Integer
         Dim R As String = ""

@@ -6,9 +6,10 @@ Imports BrareNex.Common.Extensions
     Public Overloads Property RecordSeparator As String = vbCrLf
 #Region "Primary Methods"
     Public Sub New()
-
+        MyBase.New()
     End Sub
     Public Sub New(ByVal StateValue As String, Optional mRecordSep As String = vbCrLf)
+        MyBase.New()
         Me.RecordSeparator = mRecordSep
         Me.FromString(StateValue)
     End Sub
@@ -39,7 +40,7 @@ Imports BrareNex.Common.Extensions
 
     End Sub
     Public Function ToKey(Optional Password As String = "password") As String
-        Return MyBase.ToString().ToTripleDes(Password)
+        Return Me.ToString().ToTripleDes(Password, "YOUR_INITIALIZER")
     End Function
     Public Function ToKey(ByVal Password As String, ByVal Initializer As String) As String
         Return BrareNex.Libraries.Security.Encryption.EncryptRijndael_ToString(Me.ToString(), Password, Initializer)
@@ -131,19 +132,19 @@ Imports BrareNex.Common.Extensions
             If TrimStrings Then Me.Value = Me.Value.Trim()
         End Sub
 #Region "IIndexableObject"
-        ReadOnly Property Key(Optional ByVal KeyType As Object = Nothing) As String Implements IIndexableObject(Of String).Key
+        ReadOnly Property Key(Optional ByVal KeyType As Object = Nothing) As String Implements IIndexableObject.Key
             Get
                 Return Me.FieldName
             End Get
         End Property
-        Public ReadOnly Property KeyForItem() As String Implements IIndexableObject.Key
+        Public ReadOnly Property KeyForItem() As String Implements IIndexableObject(Of String).KeyForItem
             Get
                 Return Me.FieldName
             End Get
         End Property
 #End Region
 
-        Public Overrides Function ToString() As String
+        Public Overrides Function ToString() As String Implements IIndexableObject(Of String).ToString
             Return "[" & Me.FieldName & "]=" & Me.Value
         End Function
         Public Shared Function FromString(FullString As String) As StateSerializer.StateObjectValue

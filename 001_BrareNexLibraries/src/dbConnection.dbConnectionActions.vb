@@ -20,7 +20,7 @@ Partial Public Class dbConnection
             If db.ConnectionString.Length < 3 Then Return Nothing
             If (db.DataSourceType = DataSourceTypeEnum.Excel) Then
                 If Not GetDataOrFieldnamesExcel(ObjectiveEnum.ReturnDataTable) Then Return Nothing
-            ElseIf (db.DataSourceType = DataSourceTypeEnum.Text) Then
+            ElseIf (db.DataSourceType = DataSourceTypeEnum.Csv) Then
                 If Not GetDataOrFieldnamesText(ObjectiveEnum.ReturnDataTable) Then Return Nothing
             ElseIf (db.DataSourceType = DataSourceTypeEnum.XML) Then
                 If Not GetDataOrFieldnamesXml(ObjectiveEnum.ReturnDataTable) Then Return Nothing
@@ -57,7 +57,7 @@ Partial Public Class dbConnection
             If db.ConnectionString.Length < 3 Then Return Nothing
             If (db.DataSourceType = DataSourceTypeEnum.Excel) Then
                 If Not GetDataOrFieldnamesExcel(ObjectiveEnum.GetFieldNames) Then Return Nothing
-            ElseIf (db.DataSourceType = DataSourceTypeEnum.Text) Then
+            ElseIf (db.DataSourceType = DataSourceTypeEnum.Csv) Then
                 If Not GetDataOrFieldnamesText(ObjectiveEnum.GetFieldNames) Then Return Nothing
             ElseIf (db.DataSourceType = DataSourceTypeEnum.XML) Then
                 If Not GetDataOrFieldnamesXml(ObjectiveEnum.GetFieldNames) Then Return Nothing
@@ -199,7 +199,7 @@ Partial Public Class dbConnection
                     res = New Odbc.OdbcConnection(db.ConnectionString)
                 Case DataSourceTypeEnum.Excel
                     If (Not System.IO.File.Exists(db.ConnectionString)) Then Throw New System.IO.FileNotFoundException("The Excel Workbook could not be found.", db.ConnectionString) Else Return Nothing
-                Case DataSourceTypeEnum.Text
+                Case DataSourceTypeEnum.Csv
                     If (Not System.IO.File.Exists(db.ConnectionString)) Then Throw New System.IO.FileNotFoundException("The Text File could not be found.", db.ConnectionString) Else Return Nothing
                 Case DataSourceTypeEnum.XML
                     If (Not System.IO.File.Exists(db.ConnectionString)) Then Throw New System.IO.FileNotFoundException("The XML File could not be found.", db.ConnectionString)

@@ -57,7 +57,7 @@ Public Class dbConnection
                 res = "ODBC"
             Case DataSourceTypeEnum.OleDB
                 res = "OLE DB"
-            Case DataSourceTypeEnum.Text
+            Case DataSourceTypeEnum.Csv
                 res = "Text / CSV"
             Case DataSourceTypeEnum.XML
                 res = "XML"
@@ -95,7 +95,7 @@ Public Class dbConnection
                     ' shows as "book.xlsx". A backslash at position 0 is left in place.
                     If Pos > 0 Then f = f.Substring(Pos + 1)
                     res &= " - " & """" & f & """"
-                Case DataSourceTypeEnum.Excel, DataSourceTypeEnum.Text, DataSourceTypeEnum.XML
+                Case DataSourceTypeEnum.Excel, DataSourceTypeEnum.Csv, DataSourceTypeEnum.XML
                     Dim f As String = _ConnectionString
                     Dim Pos As Integer = f.LastIndexOf("\")
                     If Pos > 0 Then f = f.Substring(Pos + 1)

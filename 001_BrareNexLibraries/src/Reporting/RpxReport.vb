@@ -47,11 +47,11 @@ Public Class RpxReport
 #Region "Rpx .rpx file support"
 
 	Public Sub ImportRpx(FN As String)			'Initialize Rpx from .Rpx file (Replace old Rpx object if already loaded)
-		Content = File.ReadAllBytes(FN)
+		Content = IO.File.ReadAllBytes(FN)
 	End Sub
 
 	Public Sub ExportRpx(FN As String)			'Export .Rpx file of object and save to file
-		File.WriteAllBytes(FN, Content)
+		IO.File.WriteAllBytes(FN, Content)
 	End Sub
 
 	Public Function ToBlankActiveReport(Optional ByVal ReturnBlankIfNoContents As Boolean = False) As DataDynamics.ActiveReports.ActiveReport

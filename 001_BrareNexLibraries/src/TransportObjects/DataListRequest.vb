@@ -51,7 +51,7 @@ Namespace TransportObjects
             ' Values are read from a new Common request built from From in And mode, not from From
             ' directly. UseCompression, Options, TimeoutDuration and ParentRecordID are not copied
             ' and keep their defaults.
-            With New BrareNex.Common.Data.DataListRequest(From, BrareNex.Common.Data.WhereClause.ModeEnum.[And])
+            With New BrareNex.Common.Data.DataListRequest(From, BrareNex.Common.Data.WhereClause.ModeEnum.Flat)
                 FilterString = .FilterString
                 SortOrder = .SortOrder
                 Source = .Source

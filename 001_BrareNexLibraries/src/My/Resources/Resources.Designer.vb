@@ -90,7 +90,7 @@ Namespace My.Resources
         
         Friend ReadOnly Property Postive_Float() As String
             Get
-                Return ResourceManager.GetString("Postive_Float", resourceCulture)
+                Return ResourceManager.GetString("Positive_Float", resourceCulture)
             End Get
         End Property
         

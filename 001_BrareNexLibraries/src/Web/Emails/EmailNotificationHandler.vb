@@ -79,7 +79,7 @@ Namespace Web.Emails
 		''' </summary>
 		''' <param name="Template">If nothing, this will attempt to use the Notification field for the template value
 		''' </param>
-		Public Sub Send(ByVal Item As Libraries.TransportObjects.ITaggableObject, ByVal Recipients As IEnumerable(Of EmailRecipient),
+		Public Sub Send(ByVal Item As Common.Transport.ITaggableObject, ByVal Recipients As IEnumerable(Of EmailRecipient),
 						Optional ByVal AdditionalTags As List(Of DataFieldBase) = Nothing, Optional ByVal Template As INotificationTemplate = Nothing,
 						Optional ByVal BlindRecipients As IEnumerable(Of EmailRecipient) = Nothing, Optional ByVal Attachments As List(Of Net.Mail.Attachment) = Nothing)
 			Dim s As String = ""
@@ -106,7 +106,7 @@ Namespace Web.Emails
 				Dim Subject As String = Generate(Item, Template.Subject, AdditionalTags, DefaultValueSep:=DefaultValueSep, FormatSep:=FormatSep)
 				' Only the body is HTML-encoded, and only for HTML templates; the subject is not
 				' encoded.
-				Dim Message As String = Generate(Item, Template.Message, AdditionalTags, DefaultValueSep:=DefaultValueSep, FormatSep:=FormatSep, EncodeHTML:=Template.IsHtml)
+				Dim Message As String = Generate(Item, Template.Message, AdditionalTags, DefaultValueSep:=DefaultValueSep, FormatSep:=FormatSep, FormatForHtml:=Template.IsHtml)
 				Dim RecipientBatches As New List(Of List(Of EmailRecipient))
 				Dim CurBatch As New List(Of EmailRecipient)
 

@@ -9,7 +9,7 @@ Public Class NotificationTemplate : Implements BrareNex.Common.Web.Emails.INotif
     Public Property Subject As String = "" Implements BrareNex.Common.Web.Emails.INotificationTemplate.Subject
     Public Property Message As String = "" Implements BrareNex.Common.Web.Emails.INotificationTemplate.Message
     Public Property IsHtml As Boolean = True Implements BrareNex.Common.Web.Emails.INotificationTemplate.IsHtml
-    Public Property IsActive As Boolean = True
+    Public Property IsActive As Boolean = True Implements BrareNex.Common.Web.Emails.INotificationTemplate.IsActive
 
     Public Sub New()
     End Sub

@@ -193,7 +193,7 @@ Namespace Web.HtmlObjects
     ''' <summary> Erzeugt einen 100% kopie des aktuellen Elements. Neue Instanz; Clone-Methode ausgeführt. </summary>
     ''' <param name="NewID"> Id des neuen Elements </param>
     Public Function Copy(ByVal NewID As String) As BaseElement
-      Dim mNew = Clone_(Me)    'Eigenschaften kopieren
+      Dim mNew = Me.Clone_()    'Eigenschaften kopieren
       ' The copy gets its own ID so Find can tell it apart from the source.
       mNew.ID = NewID
       Return mNew

@@ -99,7 +99,7 @@ Public Class StyleBuilder
             End If
         End Sub
 
-        Public Overrides Function ToString() As String
+        Public Overrides Function ToString() As String Implements IIndexableObject(Of String).ToString
             Return Attribute & ": " & Value & ToValue(Of String)(Me.Important, " !important", "") & ";"
         End Function
 

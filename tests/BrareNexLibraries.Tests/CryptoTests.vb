@@ -1,0 +1,22 @@
+''' <summary> The junk-character cipher and the TripleDES/Rijndael helpers. </summary>
+Public Class CryptoTests
+
+    <Fact>
+    Public Sub PRCrypto_BothCopies_RoundTrip()
+        Dim Coded As String = PRCrypto.Encrypt("Key1", "HELLO 42")
+        Assert.NotEqual("HELLO 42", Coded)
+        Assert.Equal("HELLO 42", PRCrypto.Decrypt("Key1", Coded))
+        Assert.Equal("HELLO 42", BrareNex.Libraries.Security.PRCrypto.Decrypt("Key1", BrareNex.Libraries.Security.PRCrypto.Encrypt("Key1", "HELLO 42")))
+    End Sub
+
+    <Fact>
+    Public Sub Encryption_RoundTripsAndReportsWrongKey()
+        Dim Coded As String = BrareNex.Libraries.Security.Encryption.EncryptTripleDes_ToString("secret text", "k1")
+        Assert.Equal("secret text", BrareNex.Libraries.Security.Encryption.DecryptTripleDes_FromString(Coded, "k1"))
+        Assert.Equal("!ERROR!", BrareNex.Libraries.Security.Encryption.DecryptTripleDes_FromString(Coded, "k2"))
+
+        Dim Rij As String = BrareNex.Libraries.Security.Encryption.EncryptRijndael_ToString("ünïcode", "k1", "iv")
+        Assert.Equal("ünïcode", BrareNex.Libraries.Security.Encryption.DecryptRijndael_FromString(Rij, "k1", "iv"))
+        Assert.Equal("bad", BrareNex.Libraries.Security.Encryption.DecryptRijndael_FromString(Rij, "k2", "iv", "bad"))
+    End Sub
+End Class

@@ -1,0 +1,53 @@
+Imports BrareNex.Libraries.DataHelpers
+
+''' <summary> Field descriptions, their SQL parameters and the SELECT builder. </summary>
+Public Class DataTests
+
+    <Fact>
+    Public Sub DataFields_HoldValuesWithTheirSqlTypes()
+        Dim Flds As New DataFields
+        Flds.Add("Name", "Name", SqlDbType.VarChar).Value = "Ann"
+        Flds.AddS("Born", New DateTime_Nullable(New Date(1990, 5, 17)))
+        Flds.AddS("Active", True)
+        Flds.AddS("Qty", 0L, 0L)
+        Flds.AddS("Price", 12L, Nothing, SqlDbType.Decimal)
+
+        Assert.True(Flds.Contains("NAME"))
+        Assert.Equal("Ann", Flds("name").Value)
+        Assert.Equal(New Date(1990, 5, 17), Flds("Born").Value)
+        Assert.Equal(1, Flds("Active").Value)
+        Assert.Equal(SqlDbType.TinyInt, Flds("Active").DataType)
+        Assert.True(IsDBNull(Flds("Qty").Value))
+        Assert.IsType(Of Decimal)(Flds("Price").Value)
+        Assert.True(Flds("Price").IsDataTypeNumeric())
+
+        Dim Param = Flds("Born").GetParameter()
+        Assert.Equal("@Born", Param.ParameterName)
+        Assert.Equal(SqlDbType.DateTime, Param.SqlDbType)
+    End Sub
+
+    <Fact>
+    Public Sub DateField_TakesNoTextAndCopiesKeepEverything()
+        Dim Fld As New DataField("Due", SqlDbType.DateTime, "Due date", True, DataField.FieldUpdatableEnum.InsertOnly)
+        Fld.Value = "not a date"
+        Assert.True(IsDBNull(Fld.Value))
+        Fld.DataType_AsType = GetType(Integer)
+        Assert.Equal(SqlDbType.Int, Fld.DataType)
+
+        Dim Copy = CType(Fld.Clone(), DataField)
+        Assert.Equal("Due date", Copy.ToString())
+        Assert.Equal(DataField.FieldUpdatableEnum.InsertOnly, Copy.Updatable)
+    End Sub
+
+    <Fact>
+    Public Sub QueryBuilder_WritesJoinsAndGrouping()
+        Dim Q As New QueryBuilder("Orders o", "c.Name,SUM(o.Total) AS Total")
+        Q.AddSource("Customers c", "", JoinTypeEnum.LEFT_OUTER_JOIN).AddFieldJoin("o.CustomerID", "c.ID").AddFieldJoin("o.Region", "c.Region", JoinPrefixEnum.OR)
+        Q.Where = "o.Total > @Min"
+        Q.Order_By = "c.Name"
+        Q.AddParameter("Min", SqlDbType.Money, 10D)
+
+        Assert.Equal("SELECT c.Name, SUM(o.Total) AS Total FROM Orders o LEFT OUTER JOIN Customers c ON o.CustomerID = c.ID OR o.Region = c.Region WHERE o.Total > @Min  GROUP BY c.Name  ORDER BY c.Name", Q.ToString())
+        Assert.Equal("@Min", Q.ToCommand().Parameters(0).ParameterName)
+    End Sub
+End Class
