@@ -19,6 +19,7 @@ PROJECTS=(
   stubs/DevComponents/DotNetBar/DevComponents.DotNetBar2.csproj
 )
 TESTS=(
+  tests/BrareNex.Tests/BrareNex.Tests.csproj
   tests/BrareNexLibraries.Tests/BrareNexLibraries.Tests.vbproj
 )
 
