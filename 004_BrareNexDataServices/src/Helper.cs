@@ -9,7 +9,7 @@ namespace BrareNex.DataServices
         /// Keeps the list order and count. An empty string becomes DBNull.Value only when
         /// ReturnBlanksAsNulls is true; otherwise every string is passed through unchanged.
         /// </summary>
-        internal static List<object> ToObjectList(List<string> Source, bool ReturnBlanksAsNulls = false)
+        internal static List<object> ToObjectList(this List<string> Source, bool ReturnBlanksAsNulls = false)
         {
             var l1 = new List<object>();
 

@@ -182,8 +182,12 @@ namespace BrareNex.Libraries
         /// Gets a string representing the file type from the file extension. 
         /// Returns empty string is there is no extension information
         /// </summary>
+        private string _FileType = "";
         public string FileType { 
+            // A type set by the caller (e.g. picked from a list) stands until it is set to "".
+            set => _FileType = value;
             get {
+                if (!_FileType.IsEmpty()) return _FileType;
                 // The result keeps the leading dot: "report.pdf " gives ".pdf". A name ending in
                 // "." has no extension and gives "".
                 if (Filename.IsEmpty() || !System.IO.Path.HasExtension(Filename.Trim())) return ""; // No extension

@@ -186,7 +186,7 @@ namespace BrareNex.DataServices.Attributes
         public IntFieldAttribute(string FieldName, SqlIntType Type = SqlIntType.BigInt)
         {
             this.FieldName = FieldName;
-            DataType = Type;
+            DataType = (SqlDbType)Type;
         }
 
         /// <summary>
@@ -266,7 +266,7 @@ namespace BrareNex.DataServices.Attributes
         public DecFieldAttribute(string FieldName, SqlDecType Type = SqlDecType.Decimal)
         {
             this.FieldName = FieldName;
-            DataType = Type;
+            DataType = (SqlDbType)Type;
         }
 
         /// <summary>

@@ -40,7 +40,7 @@ namespace BrareNex.DataServices.Attributes
             if (PropertyValue == null)
                 return DBNull.Value;
             else if (Compress)
-                return Compressor.Compress(PropertyValue, CompressionLevel.Best);
+                return Compressor.Compress(PropertyValue, (int)CompressionLevel.Best);
             else
                 return PropertyValue;
         }

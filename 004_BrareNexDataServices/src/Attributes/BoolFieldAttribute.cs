@@ -18,7 +18,7 @@ namespace BrareNex.DataServices.Attributes
         public BoolFieldAttribute(string FieldName, SqlIntType Type = SqlIntType.TinyInt)
         {
             this.FieldName = FieldName;
-            this.DataType = Type;
+            this.DataType = (System.Data.SqlDbType)Type;
         }
 
         /// <summary>

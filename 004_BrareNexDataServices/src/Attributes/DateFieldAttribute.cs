@@ -19,7 +19,7 @@ namespace BrareNex.DataServices.Attributes
         public DateFieldAttribute(string FieldName, SqlDateType Type = SqlDateType.Date, bool IncludeTime = true)
         {
             this.FieldName = FieldName;
-            this.DataType = Type;
+            this.DataType = (System.Data.SqlDbType)Type;
             this.IncludeTime = IncludeTime;
         }
 

@@ -27,7 +27,7 @@ namespace BrareNex.DataServices.Attributes
         {
             this.FromFieldName = FromFieldName;
             this.ToFieldName = ToFieldName;
-            this.DataType = Type;
+            this.DataType = (SqlDbType)Type;
             this.IncludeTime = IncludeTime;
             this.FromAllowNull = NullableFrom;
             this.ToAllowNull = NullableTo;

@@ -28,7 +28,7 @@ namespace BrareNex.DataServices.Attributes
         {
             this.FieldName = IdFieldName;
             this.TextFieldName = TextFieldName;
-            this.DataType = IdType;
+            this.DataType = (SqlDbType)IdType;
         }
 
         /// <summary>

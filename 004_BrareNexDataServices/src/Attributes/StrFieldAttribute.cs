@@ -21,7 +21,7 @@ namespace BrareNex.DataServices.Attributes
         public StrFieldAttribute(string FieldName, SqlStrType Type = SqlStrType.NVarChar)
         {
             this.FieldName = FieldName;
-            this.DataType = Type;
+            this.DataType = (System.Data.SqlDbType)Type;
         }
 
         /// <summary>

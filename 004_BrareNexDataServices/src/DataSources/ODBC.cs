@@ -33,7 +33,7 @@ namespace BrareNex.DataServices.DataSources
 				cn = (OdbcConnection)CreateConnection(Source);
 				cn.Open();
 
-				OdbcCommand cmd = new OdbcCommand(Source.DataSource, cn);
+				OdbcCommand cmd = new OdbcCommand(Source.AsODBC().SqlSelect, cn);
 				cmd.CommandTimeout = Timeout;
 				return DataExt.SQLReadDS(cmd);
 			}

@@ -1,4 +1,3 @@
-using BrareNex.Common.Collections;
 using BrareNex.Common.Extensions;
 using BrareNex.Libraries;
 using Syncfusion.XlsIO;
@@ -221,8 +220,8 @@ namespace BrareNex.DataServices.Excel
       // A font size of 1 or below is treated as unset.
       if (Style.FontSize > 1D) Rng.CellStyle.Font.Size = Style.FontSize;
       if (Style.WrapText) Rng.WrapText = Style.WrapText;
-      if (Style.HAlign != HAlign.General) Rng.HorizontalAlignment = Style.HAlign;
-      if (Style.VAlign != VAlign.General) Rng.VerticalAlignment = Style.VAlign;
+      if (Style.HAlign != HAlign.General) Rng.HorizontalAlignment = (ExcelHAlign)Style.HAlign;
+      if (Style.VAlign != VAlign.General) Rng.VerticalAlignment = (ExcelVAlign)Style.VAlign;
       if (!Style.FontColor.IsEmpty) Rng.CellStyle.Font.RGBColor = Style.FontColor;
       if (!Style.FillColor.IsEmpty) Rng.CellStyle.Color = Style.FillColor;
       // A border is drawn only when the style, the sides and the color are all set. All covers

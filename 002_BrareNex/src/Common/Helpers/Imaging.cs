@@ -20,5 +20,18 @@ namespace BrareNex.Common.Helpers
 
             return ret;
         }
+
+        /// <summary>
+        /// The window of this program behind the handle, drawn into a bitmap of its size; any other
+        /// handle gives the whole screen.
+        /// </summary>
+        public static Image CaptureWindow(System.IntPtr handle)
+        {
+            Control c = Control.FromHandle(handle);
+            if (c == null) return CaptureScreen();
+            var ret = new Bitmap(System.Math.Max(1, c.Width), System.Math.Max(1, c.Height));
+            c.DrawToBitmap(ret, new Rectangle(Point.Empty, ret.Size));
+            return ret;
+        }
     }
 }

@@ -235,7 +235,7 @@ namespace BrareNex.Libraries
             string con = ConnectionString;
             // For file-based types, only the file name is shown, and only when the file exists.
             // Otherwise the full connection string stays in the label.
-            if (IsFilename && File.Exists(con))
+            if (IsFilename && System.IO.File.Exists(con))
                 con = Path.GetFileName(con);
 
             return $"{ToStrongType().ConnectionTypeText} - [{con}]";

@@ -1,0 +1,9 @@
+// Stand-in for Syncfusion Compression (not served by any registry): the one level its callers name, with the zlib number it stands for.
+namespace Syncfusion.Compression
+{
+    public enum CompressionLevel
+    {
+        /// <summary>Smallest output, zlib level 9.</summary>
+        Best = 9
+    }
+}
