@@ -56,7 +56,6 @@ namespace SqlServerStandIn
         [DllImport(Lib)] public static extern int sqlite3_bind_double(IntPtr stmt, int i, double v);
         [DllImport(Lib, CharSet = CharSet.Unicode)] public static extern int sqlite3_bind_text16(IntPtr stmt, int i, string v, int n, IntPtr free);
         [DllImport(Lib)] public static extern int sqlite3_bind_blob(IntPtr stmt, int i, byte[] v, int n, IntPtr free);
-        [DllImport(Lib)] public static extern int sqlite3_bind_zeroblob(IntPtr stmt, int i, int n);
         [DllImport(Lib)] public static extern int sqlite3_bind_null(IntPtr stmt, int i);
         [DllImport(Lib)] public static extern int sqlite3_changes(IntPtr db);
         [DllImport(Lib)] public static extern IntPtr sqlite3_errmsg(IntPtr db);
@@ -76,7 +75,7 @@ namespace SqlServerStandIn
 
     /// <summary>
     /// A client's session: the open database file, and the running of batches, parameters, USE, BACKUP DATABASE,
-    /// CREATE/DROP DATABASE and the sys.databases / sysobjects catalog.
+    /// CREATE DATABASE and the sys.databases / sysobjects catalog.
     /// </summary>
     internal sealed class Session : IDisposable
     {
@@ -169,7 +168,7 @@ namespace SqlServerStandIn
         }
 
         /// <summary>BACKUP DATABASE: a consistent copy of the database file (VACUUM INTO), GZip-compressed when asked.</summary>
-        private void Backup(string name, string target, bool compress, Tokens w)
+        private void Backup(string name, List<string> targets, bool compress, int step, Tokens w)
         {
             string src = FileOf(name, true);
             string tmp = Path.Combine(Path.GetTempPath(), "sqlstandin-" + Guid.NewGuid().ToString("N") + Ext);
@@ -180,17 +179,28 @@ namespace SqlServerStandIn
             finally { Native.sqlite3_close_v2(db); db = keep; }
             try
             {
-                long pages = new FileInfo(tmp).Length / 4096;
-                try
+                byte[] data = File.ReadAllBytes(tmp);
+                long pages = data.Length / 4096, done = 0, total = (long)data.Length * targets.Count;
+                int reported = 0;
+                foreach (string target in targets)
                 {
-                    using (var outFile = File.Create(target))
-                    using (Stream dest = compress ? new GZipStream(outFile, CompressionLevel.Optimal) : (Stream)outFile)
-                    using (var input = File.OpenRead(tmp))
-                        input.CopyTo(dest);
-                }
-                catch (Exception ex) when (ex is IOException || ex is UnauthorizedAccessException)
-                {
-                    throw new SqlError($"Cannot open backup device '{target}'. {ex.Message}", 3201);
+                    try
+                    {
+                        using (var outFile = File.Create(target))
+                        using (Stream dest = compress ? new GZipStream(outFile, CompressionLevel.Optimal) : (Stream)outFile)
+                            for (int pos = 0; pos < data.Length; pos += 65536)
+                            {
+                                int n = Math.Min(65536, data.Length - pos);
+                                dest.Write(data, pos, n);
+                                done += n;
+                                for (; step > 0 && reported + step <= done * 100 / total; reported += step)
+                                    w?.Message(false, 3211, 0, $"{reported + step} percent processed.");
+                            }
+                    }
+                    catch (Exception ex) when (ex is IOException || ex is UnauthorizedAccessException || ex is ArgumentException)
+                    {
+                        throw new SqlError($"Cannot open backup device '{target}'. {ex.Message}", 3201);
+                    }
                 }
                 double secs = Math.Max((DateTime.Now - started).TotalSeconds, 0.001);
                 w?.Message(false, 4035, 0, $"Processed {pages} pages for database '{Path.GetFileNameWithoutExtension(src)}', file '{Path.GetFileName(src)}'.");
@@ -198,15 +208,14 @@ namespace SqlServerStandIn
             }
             finally { File.Delete(tmp); }
         }
-
         #endregion
 
         #region Batches
         private const string Name = @"(?:\[[^\]]+\]|""[^""]+""|[\w$#@]+)";
         private static readonly Regex Special = new Regex(
             @"(?:^|(?<=;))\s*(?:USE\s+(?<use>" + Name + @")" +
-            @"|BACKUP\s+DATABASE\s+(?<bdb>" + Name + @")\s+TO\s+DISK\s*=\s*(?<to>\x01\d+\x01|@\w+)(?<with>\s+WITH\s+[^;\r\n]*)?" +
-            @"|CREATE\s+DATABASE\s+(?<cdb>" + Name + @")|DROP\s+DATABASE\s+(?:IF\s+EXISTS\s+)?(?<ddb>" + Name + @")" +
+            @"|BACKUP\s+DATABASE\s+(?<bdb>" + Name + @")\s+TO\s+(?<to>DISK\s*=\s*(?:\x01\d+\x01|@\w+)(?:\s*,\s*DISK\s*=\s*(?:\x01\d+\x01|@\w+))*)(?<with>\s+WITH\s+[^;\r\n]*)?" +
+            @"|CREATE\s+DATABASE\s+(?<cdb>" + Name + @")" +
             @"|DECLARE\s+(?<var>@\w+)\s+\w+(?:\s*\([^)]*\))?(?:\s*=\s*(?<expr>[^;\r\n]+))?|SET\s+(?<var>@\w+)\s*=\s*(?<expr>[^;\r\n]+)" +
             @"|PRINT\s+(?<print>[^;\r\n]+)|IF\s+(?<if>[^;\r\n]+?)\s+(?<then>(?:SET|INSERT|UPDATE|DELETE|DROP|PRINT)\b[^;\r\n]*))\s*;?",
             RegexOptions.IgnoreCase | RegexOptions.Multiline);
@@ -267,24 +276,20 @@ namespace SqlServerStandIn
                 }
                 else if (m.Groups["bdb"].Success)
                 {
-                    string to = m.Groups["to"].Value;
-                    object file = to.StartsWith("@") ? (prms.TryGetValue(to, out object v) ? v : throw new SqlError($"Must declare the scalar variable \"{to}\".", 137))
-                        : Unmask(to, lits).Trim('\'').Replace("''", "'");
-                    bool compress = Regex.IsMatch(m.Groups["with"].Value, @"(?<!NO_)\bCOMPRESSION\b", RegexOptions.IgnoreCase);
-                    Backup(m.Groups["bdb"].Value, file?.ToString() ?? "", compress, w);
+                    // Each device gets a whole copy; STATS = n reports the progress of the copy.
+                    var files = Regex.Matches(m.Groups["to"].Value, @"\x01\d+\x01|@\w+").Cast<Match>().Select(d => d.Value.StartsWith("@")
+                        ? Convert.ToString(prms.TryGetValue(d.Value, out object v) ? v : throw new SqlError($"Must declare the scalar variable \"{d.Value}\".", 137))
+                        : Unmask(d.Value, lits).Trim('\'').Replace("''", "'")).ToList();
+                    string with = m.Groups["with"].Value;
+                    var stats = Regex.Match(with, @"\bSTATS\s*(=\s*(\d+))?", RegexOptions.IgnoreCase);
+                    int step = stats.Success ? (stats.Groups[2].Success ? int.Parse(stats.Groups[2].Value) : 10) : 0;
+                    Backup(m.Groups["bdb"].Value, files, Regex.IsMatch(with, @"(?<!NO_)\bCOMPRESSION\b", RegexOptions.IgnoreCase), step, w);
                 }
                 else if (m.Groups["cdb"].Success)
                 {
                     string file = FileOf(m.Groups["cdb"].Value, false);
                     if (File.Exists(file)) throw new SqlError($"Database '{Unquote(m.Groups["cdb"].Value)}' already exists. Choose a different database name.", 1801);
                     Native.sqlite3_close_v2(Open(file));
-                }
-                else if (m.Groups["ddb"].Success)
-                {
-                    string file = FileOf(m.Groups["ddb"].Value, true);
-                    if (string.Equals(Path.GetFileNameWithoutExtension(file), Database, StringComparison.OrdinalIgnoreCase))
-                        throw new SqlError($"Cannot drop database \"{Database}\" because it is currently in use.", 3702);
-                    File.Delete(file);
                 }
                 // Variables of the batch: DECLARE/SET keep the value SQLite computed, IF runs its one statement when true.
                 else if (m.Groups["var"].Success) prms[m.Groups["var"].Value] = m.Groups["expr"].Success ? Eval(m.Groups["expr"].Value, lits, prms) : null;
@@ -405,10 +410,7 @@ namespace SqlServerStandIn
                         if (decimal.Truncate(m) == m && m >= long.MinValue && m <= long.MaxValue) Native.sqlite3_bind_int64(stmt, i, (long)m);
                         else Native.sqlite3_bind_double(stmt, i, (double)m);
                         break;
-                    case byte[] bytes:
-                        if (bytes.Length == 0) Native.sqlite3_bind_zeroblob(stmt, i, 0);
-                        else Native.sqlite3_bind_blob(stmt, i, bytes, bytes.Length, Native.Transient);
-                        break;
+                    case byte[] bytes: Native.sqlite3_bind_blob(stmt, i, bytes.Length == 0 ? new byte[1] : bytes, bytes.Length, Native.Transient); break;
                     default:
                         string s = v is DateTime dt ? dt.ToString("yyyy-MM-dd HH:mm:ss.fff", CultureInfo.InvariantCulture)
                             : v is Guid g ? g.ToString().ToUpperInvariant() : Convert.ToString(v, CultureInfo.InvariantCulture);
