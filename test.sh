@@ -5,7 +5,7 @@ cd "$(dirname "$0")"
 export MONO_IOMAP=all DOTNET_CLI_TELEMETRY_OPTOUT=1 DOTNET_NOLOGO=1
 
 # Debian packages the build and the tests need.
-APT_PACKAGES="mono-complete xvfb xauth python3-aiosmtpd unixodbc libsqliteodbc libsqlite3-0"
+APT_PACKAGES="mono-complete xvfb xauth python3-aiosmtpd unixodbc libsqliteodbc libsqlite3-0 python3-pyftpdlib python3-openssl ssl-cert"
 missing=""
 for p in $APT_PACKAGES; do dpkg -s "$p" >/dev/null 2>&1 || missing="$missing $p"; done
 if [ -n "$missing" ]; then
@@ -17,6 +17,7 @@ PROJECTS=(
   002_BrareNex/src/BrareNex.csproj
   001_BrareNexLibraries/src/BrareNexLibraries.vbproj
   004_BrareNexDataServices/src/BrareNex.DataServices.csproj
+  007_BrareNex/src/BrareNex.Tasks.csproj
   stubs/DevComponents/DotNetBar/DevComponents.DotNetBar2.csproj
   stubs/SqlServer/SqlServerStandIn.csproj
 )
@@ -24,6 +25,7 @@ TESTS=(
   tests/BrareNex.Tests/BrareNex.Tests.csproj
   tests/BrareNexLibraries.Tests/BrareNexLibraries.Tests.vbproj
   tests/BrareNex.DataServices.Tests/BrareNex.DataServices.Tests.csproj
+  tests/BrareNex.Tasks.Tests/BrareNex.Tasks.Tests.csproj
 )
 
 for p in "${PROJECTS[@]}" "${TESTS[@]}"; do

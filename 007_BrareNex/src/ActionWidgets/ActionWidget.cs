@@ -163,7 +163,7 @@ namespace BrareNex.ActionWidgets
             for (int i = 0; i < Source.Count; i++)
             {
                 string strPath = ProcessTags(Source[i]);
-                if (File.Exists(strPath)) lstPaths.Add(strPath);
+                if (System.IO.File.Exists(strPath)) lstPaths.Add(strPath);
                 else
                 {
                     string strFolder = Path.GetDirectoryName(strPath);

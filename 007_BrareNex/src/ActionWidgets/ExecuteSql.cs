@@ -17,7 +17,7 @@ namespace BrareNex.ActionWidgets
     /// </summary>
     public class ExecuteSql : ActionWidget
     {
-        public dbConnectionBase Connection { get; set; } = new dbConnectionBase(DataSourceTypeEnum.SQLServer, "", "");
+        public dbConnectionBase Connection { get; set; } = new dbConnectionBase(DataSourceTypeEnum.SqlServer, "", "");
         public string SqlStatement { get; set; } = "";
         public string SqlFile { get; set; } = "";
         public SplitOnEnum SplitOn { get; set; } = SplitOnEnum.Whole;
@@ -28,7 +28,7 @@ namespace BrareNex.ActionWidgets
         {
             // Only SQL Server connections are accepted, and a SqlFile must exist when no statement
             // is given.
-            return Connection != null && Connection.ConnectionType == DataSourceTypeEnum.SQLServer && !Connection.ConnectionString.IsEmpty() && (!SqlStatement.IsEmpty() || (!SqlFile.IsEmpty() && File.Exists(SqlFile)));
+            return Connection != null && Connection.ConnectionType == DataSourceTypeEnum.SqlServer && !Connection.ConnectionString.IsEmpty() && (!SqlStatement.IsEmpty() || (!SqlFile.IsEmpty() && System.IO.File.Exists(SqlFile)));
         }
 
         public override string LogDataItem()
@@ -69,7 +69,7 @@ namespace BrareNex.ActionWidgets
                 // A SqlFile takes the place of SqlStatement when both are set.
                 if (!SqlFile.IsEmpty())
                 {
-                    Sql = File.ReadAllText(SqlFile);
+                    Sql = System.IO.File.ReadAllText(SqlFile);
                 }
 
                 // Blank lines are dropped here, so the split modes never see empty lines.

@@ -26,7 +26,7 @@ namespace BrareNex.Tasks
 			DateTime dt = new DateTime(now.Year, now.Month, now.Day, dtmStartOn.Hour, dtmStartOn.Minute, 0);
 			if (Interval <= IntervalEnum.Sunday)
 			{
-				if (Interval != IntervalEnum.Daily && ((int)now.DayOfWeek != (short)Interval)) return false;
+				if (Interval != IntervalEnum.Daily && ((int)now.DayOfWeek != (short)Interval % 7)) return false;
 			}
 			else if (Interval == IntervalEnum.Monthly)
 			{

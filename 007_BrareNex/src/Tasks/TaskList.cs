@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Threading.Tasks;
 using BrareNex.ActionWidgets;
+using BrareNex.Common;
 using BrareNex.Common.Extensions;
 using System.Data;
 using BrareNex.Libraries;
