@@ -17,6 +17,7 @@ PROJECTS=(
   002_BrareNex/src/BrareNex.csproj
   001_BrareNexLibraries/src/BrareNexLibraries.vbproj
   004_BrareNexDataServices/src/BrareNex.DataServices.csproj
+  003_DorteRixControlsBars/src/DorteRix.Controls.Bars.csproj
   007_BrareNex/src/BrareNex.Tasks.csproj
   stubs/DevComponents/DotNetBar/DevComponents.DotNetBar2.csproj
   stubs/SqlServer/SqlServerStandIn.csproj
@@ -26,6 +27,7 @@ TESTS=(
   tests/BrareNexLibraries.Tests/BrareNexLibraries.Tests.vbproj
   tests/BrareNex.DataServices.Tests/BrareNex.DataServices.Tests.csproj
   tests/BrareNex.Tasks.Tests/BrareNex.Tasks.Tests.csproj
+  tests/DorteRix.Controls.Bars.Tests/DorteRix.Controls.Bars.Tests.csproj
 )
 
 for p in "${PROJECTS[@]}" "${TESTS[@]}"; do
