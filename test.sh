@@ -19,6 +19,9 @@ PROJECTS=(
   004_BrareNexDataServices/src/BrareNex.DataServices.csproj
   003_DorteRixControlsBars/src/DorteRix.Controls.Bars.csproj
   007_BrareNex/src/BrareNex.Tasks.csproj
+  006_BrareNexSharedControls/src/BrareNexSharedControls.vbproj
+  005_BrareNexServerAgent/src/BrareNex.ServerAgent.csproj
+  008_PRAgentService/src/PRAgentService.csproj
   stubs/DevComponents/DotNetBar/DevComponents.DotNetBar2.csproj
   stubs/SqlServer/SqlServerStandIn.csproj
 )
@@ -28,6 +31,7 @@ TESTS=(
   tests/BrareNex.DataServices.Tests/BrareNex.DataServices.Tests.csproj
   tests/BrareNex.Tasks.Tests/BrareNex.Tasks.Tests.csproj
   tests/DorteRix.Controls.Bars.Tests/DorteRix.Controls.Bars.Tests.csproj
+  tests/BrareNex.ServerAgent.Tests/BrareNex.ServerAgent.Tests.csproj
 )
 
 for p in "${PROJECTS[@]}" "${TESTS[@]}"; do

@@ -87,6 +87,7 @@ namespace BrareNex.ServerAgent
 				// decrypting.
 				ImpPassword = row["ImpPassword"].ToString().FromTripleDes(EncKey, "", EncSalt);
 				ImpDomain = row["ImpDomain"].ToString();
+				Impersonation = new System.Net.NetworkCredential(ImpUsername, ImpPassword, ImpDomain);
 			}
 		}
 
@@ -94,6 +95,7 @@ namespace BrareNex.ServerAgent
 		{
 			DataSet ds = ConfigDataset(false);
 			ds.WriteXml(ConfigFilename);
+			Impersonation = new System.Net.NetworkCredential(ImpUsername, ImpPassword, ImpDomain);
 		}
 
 		/// <summary>

@@ -184,7 +184,7 @@ namespace BrareNex.ServerAgent
             // btnOk
             // 
             this.btnOk.Anchor = ((System.Windows.Forms.AnchorStyles)((System.Windows.Forms.AnchorStyles.Top | System.Windows.Forms.AnchorStyles.Right)));
-            this.btnOk.ButtonType = BrareNex.SharedControls.DialogButton.ButtonTypeEnum.OK;
+            this.btnOk.ButtonType = BrareNex.SharedControls.DialogButton.ButtonTypeEnum.Ok;
             this.btnOk.Location = new System.Drawing.Point(391, 7);
             this.btnOk.Name = "btnOk";
             this.btnOk.Size = new System.Drawing.Size(90, 28);

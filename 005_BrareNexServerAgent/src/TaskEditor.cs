@@ -286,9 +286,9 @@ namespace BrareNex.ServerAgent
 
         private void Populate_DownloadFile(DownloadFile Task)
         {
-            radDown_WebService.Checked = Task.Source == DownloadFile.SourceEnum.WebService;
-            radDown_Ftp.Checked = Task.Source == DownloadFile.SourceEnum.FTP;
-            radDown_Url.Checked = Task.Source == DownloadFile.SourceEnum.Url;
+            radDown_WebService.Checked = Task.Source == DownloadFile.SourceEnum.Web_Service;
+            radDown_Ftp.Checked = Task.Source == DownloadFile.SourceEnum.Ftp_Server;
+            radDown_Url.Checked = Task.Source == DownloadFile.SourceEnum.Web_Url;
             // Run before the text fields are filled, to set the URL label and the FTP panel
             // visibility from the radios just assigned.
             radDown_From_Click(null, null);
@@ -318,7 +318,7 @@ namespace BrareNex.ServerAgent
             // path.
             var NewTask = new DownloadFile()
             {
-                Source = DownloadFile.SourceEnum.Url,
+                Source = DownloadFile.SourceEnum.Web_Url,
                 Username = "",
                 Password = "",
                 FtpFilename = "",
@@ -326,7 +326,7 @@ namespace BrareNex.ServerAgent
 
             if (radDown_Ftp.Checked)
             {
-                NewTask.Source = DownloadFile.SourceEnum.FTP;
+                NewTask.Source = DownloadFile.SourceEnum.Ftp_Server;
                 NewTask.Username = txtDown_Username.Text;
                 NewTask.Password = txtDown_Password.Text;
                 NewTask.FtpFilename = txtDown_FtpFile.Text;
@@ -334,7 +334,7 @@ namespace BrareNex.ServerAgent
             }
             else if (radDown_WebService.Checked)
             {
-                NewTask.Source = DownloadFile.SourceEnum.WebService;
+                NewTask.Source = DownloadFile.SourceEnum.Web_Service;
             }
             NewTask.Url = txtDown_Url.Text;
             NewTask.TargetFilename = txtDown_SaveTo.Filename;
@@ -464,7 +464,7 @@ namespace BrareNex.ServerAgent
                     var TaskItem = new ExecuteFile();
                     // The program must already exist on this machine when the task is saved, not
                     // only when it runs.
-                    if (txtRun_Program.Filename.IsEmpty() || !File.Exists(txtRun_Program.Filename))
+                    if (txtRun_Program.Filename.IsEmpty() || !System.IO.File.Exists(txtRun_Program.Filename))
                     {
                         throw new Exception("Program file could not be found");
                     }

@@ -439,7 +439,7 @@ Partial Class AttachmentBrowser
         Me.lvwData.PrimaryKeyColumn.Key = ""
         Me.lvwData.PrimaryKeyColumn.LookupTableNo = -1
         Me.lvwData.PrimaryKeyColumn.Tag = Nothing
-        Me.lvwData.PrimaryKeyColumn.Updatable = BrareNex.Libraries.DataField.FieldUpdatableEnum.Insert
+        Me.lvwData.PrimaryKeyColumn.Updatable = BrareNex.Libraries.DataField.FieldUpdatableEnum.InsertOnly
         Me.lvwData.PrimaryKeyColumn.Value = ""
         Me.lvwData.PrimaryKeyColumn.Visible = false
         Me.lvwData.Size = New System.Drawing.Size(397, 273)

@@ -21,10 +21,10 @@ Public Class AttachmentBrowser
         tsbDelete.Image = Images.Delete(16)
         tsbExport.Image = Images.Excel(16)
         tsbRefresh.Image = Images.Refresh(16)
-        tsbPreview.Image = Images.Preview_16()
+        tsbPreview.Image = Images.Preview(16)
         tsbSaveTo.Image = Images.Apply(16)
         tsbLoadFrom.Image = Images.Browse_16()
-        tsbPaste.Image = My.Resources.Paste_16
+        tsbPaste.Image = Images.Paste(16)
         tsbOk.Image = Images.Ok(16)
         tsbCancel.Image = Images.Cancel(16)
 
@@ -548,7 +548,7 @@ Public Class AttachmentBrowser
             End If
 
             If errInfo.Count > 0 Then
-                MsgBox("Some information was invalid due to the following reasons:" & vbCrLf & CommonMod_Text.ToString(errInfo.GetMessages, vbCrLf, "", "- ", "", "", ""), MsgBoxStyle.Exclamation, "Error Saving Document")
+                MsgBox("Some information was invalid due to the following reasons:" & vbCrLf & BrareNex.Common.Extensions.StringExt.ToString(errInfo.GetMessages, vbCrLf, "", "- ", "", "", ""), MsgBoxStyle.Exclamation, "Error Saving Document")
                 Exit Sub
             End If
 

@@ -72,7 +72,7 @@ Public Class ErrorBox
             Me.Tag = Tag
             Me.ParentForm = Frm
             SetScreenPrint(Frm)
-            If Frm Is Nothing Then ScreenPrint = ScreenCapturing.CaptureScreen()
+            If Frm Is Nothing Then ScreenPrint = BrareNex.Common.Helpers.Imaging.CaptureScreen()
         End Sub
 
         Sub SetScreenPrint(ByVal Form As Form)

@@ -413,7 +413,7 @@ Public Class Images
             Case DataSourceTypeEnum.OleDb
                 MyImage = My.Resources.OleDB_Icon
 
-            Case DataSourceTypeEnum.Database
+            Case DataSourceTypeEnum.ODBC
                 MyImage = My.Resources.Database_Icon
 
             Case DataSourceTypeEnum.JSON
@@ -429,10 +429,10 @@ Public Class Images
             Case DataSourceTypeEnum.CSV
                 MyImage = My.Resources.CsvFile
 
-            Case DataSourceTypeEnum.Text
+            Case DataSourceTypeEnum.FixedText
                 MyImage = My.Resources.TextFile_Icon
 
-            Case DataSourceTypeEnum.SqlServerFile
+            Case DataSourceTypeEnum.SqlScript
                 ' This resource is a bitmap, so the Bitmap constructor stretches it to a square
                 ' ImgSize by ImgSize instead of going through GetIconImage. For example, the
                 ' default 32 gives 32×32.

@@ -76,7 +76,7 @@ Public Class PRCombobox
         Public Property zOriginalItem As ComboItem = Nothing
         Public Overrides ReadOnly Property Index As Integer
             Get
-                Return Parent.cboData.Items.IndexOf(ComboItem.GetKey(Me.ID, Me.Code, ComboKeyModeEnum.IDorCode_ID_Wins))
+                Return Parent.cboData.Items.IndexOf(ComboItem.GetKey(Me.ID, Me.Code, ComboKeyModeEnum.Code_or_ID))
             End Get
         End Property
 
@@ -152,7 +152,7 @@ Public Class PRCombobox
                 .Text = Me.Text
                 ' The key uses the same IDorCode_ID_Wins mode as the Index property, so both sides
                 ' build keys the same way.
-                .Value = ComboItem.GetKey(Me.ID, Me.Code, ComboKeyModeEnum.IDorCode_ID_Wins)
+                .Value = ComboItem.GetKey(Me.ID, Me.Code, ComboKeyModeEnum.Code_or_ID)
                 If Me.Style IsNot Nothing Then
                     .BackColor = Me.Style.BackColor
                     .FontName = Me.Style.FontName
@@ -174,7 +174,7 @@ Public Class PRCombobox
     End Class
     Public Class ComboItems
         Private Parent As PRCombobox
-        Private Const cnstKeyType As ComboKeyModeEnum = ComboKeyModeEnum.IDorCode_ID_Wins
+        Private Const cnstKeyType As ComboKeyModeEnum = ComboKeyModeEnum.Code_or_ID
         Friend Sub New(ByVal mParent As PRCombobox)
             Parent = mParent
         End Sub

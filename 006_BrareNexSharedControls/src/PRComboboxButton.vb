@@ -164,7 +164,7 @@ Public Class PRComboboxButton
         Public Function IndexOf(ByVal Item As BrareNex.Libraries.ComboItem) As Integer
             Dim IC As Integer = Count - 1
             For Index As Integer = 0 To IC
-                If Me.Item(Index).GetKey(Libraries.ComboKeyModeEnum.ID_CODE) = Item.GetKey(Libraries.ComboKeyModeEnum.ID_CODE) Then Return Index
+                If Me.Item(Index).GetKey(Libraries.ComboKeyModeEnum.Code_or_ID) = Item.GetKey(Libraries.ComboKeyModeEnum.Code_or_ID) Then Return Index
             Next
             Return -1
         End Function

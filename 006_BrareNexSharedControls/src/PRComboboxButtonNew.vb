@@ -211,7 +211,7 @@ Public Class PRComboboxButtonNew
         End Function
         Public Function IndexOf(ByVal Item As BrareNex.Libraries.ComboItem) As Integer
             For i As Integer = 0 To Me.Count - 1
-                If Me.Item(i).GetKey(Libraries.ComboKeyModeEnum.Default) = Item.GetKey(Libraries.ComboKeyModeEnum.Default) Then Return i
+                If Me.Item(i).GetKey(Libraries.ComboKeyModeEnum._Default) = Item.GetKey(Libraries.ComboKeyModeEnum._Default) Then Return i
             Next
             Return -1
         End Function

@@ -373,7 +373,7 @@ Public Class PRMultiComboboxButton
             For idx As Int32 = 0 To Me.Count - 1
                 ' Entries match when their kmBoth keys are equal, even if they are different
                 ' objects.
-                If Me.Item(idx).GetKey(ComboKeyModeEnum.kmBoth) = Item.GetKey(ComboKeyModeEnum.kmBoth) Then Return idx
+                If Me.Item(idx).GetKey(ComboKeyModeEnum.Code_or_ID) = Item.GetKey(ComboKeyModeEnum.Code_or_ID) Then Return idx
             Next
             Return -1
         End Function

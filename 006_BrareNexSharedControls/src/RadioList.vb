@@ -102,13 +102,13 @@ Public Class RadioList
     ''' </summary>
     Public Function ItemFor(ByVal ID As Integer) As DevComponents.DotNetBar.Controls.CheckBoxX
         For i = 0 To Me.Count - 1
-            If Me(i).CheckValue = ID Then Return Me(i)
+            If Me(i).CheckValueChecked = ID Then Return Me(i)
         Next
         Return Nothing
     End Function
     Public Function ItemFor(ByVal Code As String) As DevComponents.DotNetBar.Controls.CheckBoxX
         For i = 0 To Me.Count - 1
-            If Me(i).CheckValue = Code Then Return Me(i)
+            If Me(i).CheckValueChecked = Code Then Return Me(i)
         Next
         Return Nothing
     End Function
@@ -125,7 +125,7 @@ Public Class RadioList
         Set(ByVal Value As String)
             ' Every item is set, so a Value with no match leaves all items unchecked.
             For i = 0 To Me.Count - 1
-                If Me(i).CheckValue.ToString = Value Then
+                If Me(i).CheckValueChecked.ToString = Value Then
                     Me(i).Checked = True
                 Else
                     Me(i).Checked = False
@@ -147,7 +147,7 @@ Public Class RadioList
         Set(ByVal Value As Integer)
             For i = 0 To Me.Count - 1
                 ' Only for lists built with numeric values; a non-numeric Code makes CType throw.
-                If CType(Me(i).CheckValue, Integer) = Value Then
+                If CType(Me(i).CheckValueChecked, Integer) = Value Then
                     Me(i).Checked = True
                 Else
                     Me(i).Checked = False

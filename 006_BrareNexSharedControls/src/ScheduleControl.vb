@@ -22,14 +22,14 @@ Public Class ScheduleControl
         cboInterval.Items.Add(New ComboItem(ScheduleIntervalEnum.Saturday, "Saturdays"))
         cboInterval.Items.Add(New ComboItem(ScheduleIntervalEnum.Monthly, "Monthly"))
         cboInterval.Items.Add(New ComboItem(ScheduleIntervalEnum.Custom, "Custom"))
-        cboInterval.Items.Add(New ComboItem(ScheduleIntervalEnum.Every12Hours, "Every 12 Hours"))
-        cboInterval.Items.Add(New ComboItem(ScheduleIntervalEnum.Every8Hours, "Every 8 Hours"))
-        cboInterval.Items.Add(New ComboItem(ScheduleIntervalEnum.Every4Hours, "Every 4 Hours"))
-        cboInterval.Items.Add(New ComboItem(ScheduleIntervalEnum.Every2Hours, "Every 2 Hours"))
-        cboInterval.Items.Add(New ComboItem(ScheduleIntervalEnum.Every60Minutes, "Every 60 Minutes"))
-        cboInterval.Items.Add(New ComboItem(ScheduleIntervalEnum.Every30Minutes, "Every 30 Minutes"))
-        cboInterval.Items.Add(New ComboItem(ScheduleIntervalEnum.Every20Minutes, "Every 20 Minutes"))
-        cboInterval.Items.Add(New ComboItem(ScheduleIntervalEnum.Every10Minutes, "Every 10 Minutes"))
+        cboInterval.Items.Add(New ComboItem(ScheduleIntervalEnum.Every_12_Hours, "Every 12 Hours"))
+        cboInterval.Items.Add(New ComboItem(ScheduleIntervalEnum.Every_8_Hours, "Every 8 Hours"))
+        cboInterval.Items.Add(New ComboItem(ScheduleIntervalEnum.Every_4_Hours, "Every 4 Hours"))
+        cboInterval.Items.Add(New ComboItem(ScheduleIntervalEnum.Every_2_Hours, "Every 2 Hours"))
+        cboInterval.Items.Add(New ComboItem(ScheduleIntervalEnum.Every_60_Minutes, "Every 60 Minutes"))
+        cboInterval.Items.Add(New ComboItem(ScheduleIntervalEnum.Every_30_Minutes, "Every 30 Minutes"))
+        cboInterval.Items.Add(New ComboItem(ScheduleIntervalEnum.Every_20_Minutes, "Every 20 Minutes"))
+        cboInterval.Items.Add(New ComboItem(ScheduleIntervalEnum.Every_10_Minutes, "Every 10 Minutes"))
 
         ' Setting the index raises SelectedIndexChanged, so the extra controls start hidden to
         ' match "<Not Scheduled>".

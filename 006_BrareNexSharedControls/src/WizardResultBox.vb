@@ -97,7 +97,7 @@ Public Class WizardResultBox
       If Result = WizardResultEnum.Success Then
         Me.panResult.HeaderBrush.Color = System.Drawing.Color.MediumSeaGreen
         Me.panResult.BodyBrush.Color = System.Drawing.Color.FromArgb(200, 255, 200)
-        Me.panResult.Watermark = BrareNex.Images.Ok(128)
+        Me.panResult.Watermark = Images.Ok(128)
       ElseIf Result = WizardResultEnum.Errors Then
         Me.panResult.HeaderBrush.Color = System.Drawing.Color.Salmon
         Me.panResult.BodyBrush.Color = System.Drawing.Color.FromArgb(255, 200, 200)
@@ -105,7 +105,7 @@ Public Class WizardResultBox
       ElseIf Result = WizardResultEnum.Warnings Then
         Me.panResult.HeaderBrush.Color = System.Drawing.Color.FromArgb(192, 192, 0)
         Me.panResult.BodyBrush.Color = System.Drawing.Color.FromArgb(255, 255, 192)
-        Me.panResult.Watermark = BrareNex.Images.Warning(128)
+        Me.panResult.Watermark = Images.Warning(128)
       ElseIf Result = WizardResultEnum.Info Then
         Me.panResult.HeaderBrush.Color = System.Drawing.Color.CornflowerBlue
         Me.panResult.BodyBrush.Color = System.Drawing.Color.AliceBlue

@@ -50,9 +50,9 @@ Public Class dbConnectionBuilder
 
         AddDataSource(DataSourceTypeEnum.SqlServer, tbiSQLServer, tpgSQL)
         AddDataSource(DataSourceTypeEnum.Csv, tbiCsv, tpgCSV)
-        AddDataSource(DataSourceTypeEnum.ExcelWorksheet, tbiExcel, tpgSelectFile)
-        AddDataSource(DataSourceTypeEnum.XmlData, tbiXml, tpgSelectFile)
-        AddDataSource(DataSourceTypeEnum.SqlInsert, tbiSqlInsert, tpgSelectFile)
+        AddDataSource(DataSourceTypeEnum.Excel, tbiExcel, tpgSelectFile)
+        AddDataSource(DataSourceTypeEnum.XML, tbiXml, tpgSelectFile)
+        AddDataSource(DataSourceTypeEnum.SqlScript, tbiSqlInsert, tpgSelectFile)
         AddDataSource(DataSourceTypeEnum.FixedText, tbiText, tpgText)
         AddDataSource(DataSourceTypeEnum.Json, tbiJson, tpgSelectFile)
         AddDataSource(DataSourceTypeEnum.OleDB, tbiOleDb, tpgOleDB)
@@ -154,10 +154,10 @@ Public Class dbConnectionBuilder
         Select Case DataSource
             ' These types name a worksheet or element instead of a SQL statement, so the combo
             ' accepts typed text.
-            Case DataSourceTypeEnum.ExcelWorksheet, DataSourceTypeEnum.XmlData, DataSourceTypeEnum.Json, DataSourceTypeEnum.SqlInsert
+            Case DataSourceTypeEnum.Excel, DataSourceTypeEnum.XML, DataSourceTypeEnum.Json, DataSourceTypeEnum.SqlScript
                 txtSqlSelect.Visible = False
                 lblSqlSelect.Visible = False
-                If DataSource = DataSourceTypeEnum.ExcelWorksheet Then
+                If DataSource = DataSourceTypeEnum.Excel Then
                     lblTableName.Text = "Worksheet name"
                 Else
                     lblTableName.Text = "Table name"
@@ -369,7 +369,7 @@ Public Class dbConnectionBuilder
             ' File-based types return the bare path. A type with no case returns Nothing, which
             ' btnOk_Click treats the same as "".
             Select Case DataSource
-                Case DataSourceTypeEnum.ExcelWorksheet, DataSourceTypeEnum.Access, DataSourceTypeEnum.Json, DataSourceTypeEnum.XmlData, DataSourceTypeEnum.SqlInsert
+                Case DataSourceTypeEnum.Excel, DataSourceTypeEnum.Access, DataSourceTypeEnum.Json, DataSourceTypeEnum.XML, DataSourceTypeEnum.SqlScript
                     Return txtSelectFile.Text
                 Case DataSourceTypeEnum.SqlServer
                     Dim scsb As New System.Data.SqlClient.SqlConnectionStringBuilder
@@ -411,10 +411,10 @@ Public Class dbConnectionBuilder
                     On Error Resume Next
                     cboSqlNetLib.SelectItem(scsb.NetworkLibrary, False)
 
-                Case DataSourceTypeEnum.ExcelWorksheet,
+                Case DataSourceTypeEnum.Excel,
                      DataSourceTypeEnum.Json,
-                     DataSourceTypeEnum.XmlData,
-                     DataSourceTypeEnum.SqlInsert
+                     DataSourceTypeEnum.XML,
+                     DataSourceTypeEnum.SqlScript
                     txtSelectFile.Text = value
 
                 Case DataSourceTypeEnum.Access
@@ -458,7 +458,7 @@ Public Class dbConnectionBuilder
     ''' </value>
     Public Property SqlSelect() As String
         Get
-            If DataSource.IsIn(DataSourceTypeEnum.ExcelWorksheet, DataSourceTypeEnum.XmlData, DataSourceTypeEnum.SqlInsert, DataSourceTypeEnum.Json) Then
+            If DataSource.IsIn(DataSourceTypeEnum.Excel, DataSourceTypeEnum.XML, DataSourceTypeEnum.SqlScript, DataSourceTypeEnum.Json) Then
                 Return cboTableName.Text
             ElseIf DataSource = DataSourceTypeEnum.Csv Then
                 ' Start, divider and end are joined with "__". For example, `"`, `,`, `"` gives
@@ -490,7 +490,7 @@ Public Class dbConnectionBuilder
             End If
         End Get
         Set(ByVal value As String)
-            If DataSource.IsIn(DataSourceTypeEnum.ExcelWorksheet, DataSourceTypeEnum.XmlData, DataSourceTypeEnum.SqlInsert, DataSourceTypeEnum.Json) Then
+            If DataSource.IsIn(DataSourceTypeEnum.Excel, DataSourceTypeEnum.XML, DataSourceTypeEnum.SqlScript, DataSourceTypeEnum.Json) Then
                 cboTableName.Text = value
             ElseIf DataSource = DataSourceTypeEnum.Csv Then
                 Dim Dlm As String() = ConnectionTypes.Csv.DelimitersFromString(value, "__")
@@ -619,7 +619,7 @@ Public Class dbConnectionBuilder
         Dim cn As New BrareNex.Libraries.dbConnectionBase(DataSource, ConnectionString, SqlSelect)
         ' Names and statements are checked only when the record source panel is shown.
         If ShowRecordSource Then
-            If DataSource.IsIn(DataSourceTypeEnum.ExcelWorksheet, DataSourceTypeEnum.XmlData, DataSourceTypeEnum.SqlInsert, DataSourceTypeEnum.Json) Then
+            If DataSource.IsIn(DataSourceTypeEnum.Excel, DataSourceTypeEnum.XML, DataSourceTypeEnum.SqlScript, DataSourceTypeEnum.Json) Then
                 If cboTableName.Text.Trim = "" Then
                     MsgBox("You must specify a Table / Worksheet / Object name that contains the data.", MsgBoxStyle.Exclamation, "Invalid Object Name")
                     Exit Sub

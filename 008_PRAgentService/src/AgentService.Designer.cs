@@ -28,7 +28,7 @@ namespace PRAgentService
         /// </summary>
         private void InitializeComponent()
         {
-            this.ServiceName = "Service1";
+            this.ServiceName = "PRServerAgent";
         }
 
         #endregion

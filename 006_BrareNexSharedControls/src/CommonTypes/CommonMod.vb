@@ -234,7 +234,7 @@ Public Module CommonMod
 
 
   Public Function CaptureToImage(Source As IWin32Window) As Image
-    Return ScreenCapturing.CaptureWindow(Source.Handle)
+    Return BrareNex.Common.Helpers.Imaging.CaptureWindow(Source.Handle)
   End Function
 
 

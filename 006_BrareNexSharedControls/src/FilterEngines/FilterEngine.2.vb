@@ -86,7 +86,7 @@ Namespace FilterEngines
                 If value Is Nothing Then
                     If Not _Node Is Nothing Then
                         RemoveHandler _Node.CheckStateChanged, AddressOf Me.CheckedChanged
-                        If Me.FieldType = FilterField.FilterFieldTypeEnum.Custom Or Me.FieldType = FilterFieldTypeEnum.AdvancedLookup Then
+                        If Me.FieldType = FilterFieldTypeEnum.Custom Or Me.FieldType = FilterFieldTypeEnum.AdvancedLookup Then
                             RemoveHandler _Node.CustomControl.Click, AddressOf Me.AddButton_Click
                             RemoveHandler _Node.CustomControl.MouseEnter, AddressOf Me.AddButton_MouseEnter
                             RemoveHandler _Node.CustomControl.MouseLeave, AddressOf Me.AddButton_MouseLeave
@@ -108,7 +108,7 @@ Namespace FilterEngines
                     AddHandler _Node.CheckStateChanged, AddressOf Me.CheckedChanged
                     ' Custom and AdvancedLookup nodes get an add button as their custom control,
                     ' and the button's height sets the row height.
-                    If Me.FieldType = FilterField.FilterFieldTypeEnum.Custom Or Me.FieldType = FilterFieldTypeEnum.AdvancedLookup Then
+                    If Me.FieldType = FilterFieldTypeEnum.Custom Or Me.FieldType = FilterFieldTypeEnum.AdvancedLookup Then
                         _Node.InteractiveCheckBox = True
                         Dim AddButton As New LinkLabel
                         With AddButton
@@ -174,7 +174,7 @@ Namespace FilterEngines
             IsBusy = False
         End Sub
 
-        Sub New(FldType As FilterEngineField.FilterFieldTypeEnum, Optional mSecurity As Boolean = False)
+        Sub New(FldType As FilterFieldTypeEnum, Optional mSecurity As Boolean = False)
             Me.New
             Me.FieldType = FldType
             Me.CheckedByDefault = DefaultSelectedEnum.All
@@ -202,7 +202,7 @@ Namespace FilterEngines
             Me.CopyFrom(DataField)
         End Sub
 
-        Sub New(DataField As Libraries.DataField, FldType As FilterEngineField.FilterFieldTypeEnum, Optional mSecurity As Boolean = False)
+        Sub New(DataField As Libraries.DataField, FldType As FilterFieldTypeEnum, Optional mSecurity As Boolean = False)
             Me.New(FldType, mSecurity)
             Me.CopyFrom(DataField)
         End Sub
@@ -229,12 +229,12 @@ Namespace FilterEngines
                     .Value = mVal.ID
                     .Checked = mVal.Checked
                     ' Only Active values can be toggled, and NoAccess values are marked as having
-                    ' no access. The Visible test relies on the enum order: states up to Inactive
+                    ' no access. The Visible test relies on the enum order: states up to UserEditable
                     ' are shown.
                     .Enabled = (mVal.State = Common.ManagerForms.ValueStateEnum.Active)
                     .CheckedByDefault = mVal.DefaultChecked
                     .HasAccess = Not (mVal.State = Common.ManagerForms.ValueStateEnum.NoAccess)
-                    .Visible = mVal.State <= Common.ManagerForms.ValueStateEnum.Inactive
+                    .Visible = mVal.State <= Common.ManagerForms.ValueStateEnum.UserEditable
                 End With
             Next
         End Sub

@@ -28,8 +28,8 @@ Namespace FilterEngines
             _ToolTip = ""
             Value = Fld.InvisibleValue
             Enabled = True
-            Checked = Fld.CheckedByDefault = BrareNex.SharedControls.DefaultSelectedEnum.All
-            CheckedByDefault = (Fld.CheckedByDefault = BrareNex.SharedControls.DefaultSelectedEnum.All)
+            Checked = Fld.CheckedByDefault = BrareNex.SharedControls.FilterEngines.DefaultSelectedEnum.All
+            CheckedByDefault = (Fld.CheckedByDefault = BrareNex.SharedControls.FilterEngines.DefaultSelectedEnum.All)
             Visible = True
             _Index = Idx
             FontBold = False

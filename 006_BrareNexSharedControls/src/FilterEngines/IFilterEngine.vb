@@ -11,6 +11,10 @@ Friend Interface IFilterEngine
   ''' </summary>
   ReadOnly Property TreeView() As TreeViewAdv
   Sub PerformApply()
+  ''' <summary>
+  ''' The text colour of a field of this type.
+  ''' </summary>
+  ReadOnly Property Item(ByVal FieldType As FilterFieldTypeEnum) As Color
 
 End Interface
 End Namespace

@@ -72,7 +72,7 @@ Public Class PRFilterEngine
         End Set
     End Property
 
-    Public Property TextColor(ByVal FilterFieldType As FilterFieldTypeEnum) As Color
+    Public Property TextColor(ByVal FilterFieldType As FilterFieldTypeEnum) As Color Implements IFilterEngine.Item
         Get
             Return _TextColor(FilterFieldType)
         End Get

@@ -69,7 +69,7 @@ Public Class FilterEngineField
         Me.FieldType = fType
     End Sub
 
-    Public Sub New(ByVal Fld As FilterField)
+    Public Sub New(ByVal Fld As Common.ManagerForms.FilterField)
         ' This path skips the parameterless constructor, so Checked and ForeColor keep their type
         ' defaults. FieldType keeps its default if the filter type matches none of the three
         ' cases.
@@ -100,7 +100,7 @@ Public Class FilterEngineField
     End Sub
 
     <System.Runtime.CompilerServices.IndexerName("Key")>
-    Public Overrides ReadOnly Property Item(Optional ByVal KeyType As Object = Nothing) As String
+    Public Overrides ReadOnly Property Key(Optional ByVal KeyType As Object = Nothing) As String
         Get
             ' The key is the trimmed prefix plus FieldName. For example, prefix " Grp " with
             ' FieldName "Dept" gives "GrpDept". A null or blank prefix gives FieldName alone.
@@ -190,20 +190,20 @@ Public Class FilterEngineField
 
     End Sub
 
-    Public Function ToFilterFieldNew() As FilterField
+    Public Function ToFilterFieldNew() As Common.ManagerForms.FilterField
         ' The third argument is True unless ExcludeIfAllSelected is set and the field has no
         ' security.
-        Dim fF As FilterField = New FilterField(MyBase.ToFieldNew, Me.FieldType + 1, (Me.HasSecurity Or (Not Me.ExcludeIfAllSelected)))
+        Dim fF As Common.ManagerForms.FilterField = New Common.ManagerForms.FilterField(MyBase.ToFieldNew, Me.FieldType + 1, (Me.HasSecurity Or (Not Me.ExcludeIfAllSelected)))
 
 
         Select Case Me.CheckedByDefault
             Case DefaultSelectedEnum.All
-                fF.DefaultChecked = DefaultCheckedEnum.AllValues
+                fF.DefaultChecked = DefaultCheckedEnum.All
             Case DefaultSelectedEnum.None
-                fF.DefaultChecked = DefaultCheckedEnum.NoValues
+                fF.DefaultChecked = DefaultCheckedEnum.None
             ' Some, and any unrecognised value, map to SomeValues.
             Case Else
-                fF.DefaultChecked = DefaultCheckedEnum.SomeValues
+                fF.DefaultChecked = DefaultCheckedEnum.Some
         End Select
 
         If Not Me.DefaultCheckedValues Is Nothing AndAlso Me.DefaultCheckedValues.Count > 0 Then

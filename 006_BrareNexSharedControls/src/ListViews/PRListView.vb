@@ -506,7 +506,7 @@ Public Class PRListView
 
         ' The size menu opens only on a right-click over the header row. The column under the
         ' pointer is found by testing each header cell's rectangle.
-        If e.Button = Windows.Forms.MouseButtons.Right Then
+        If e.Button = System.Windows.Forms.MouseButtons.Right Then
             ' Rows(0) below needs at least one row.
             If grdData.Rows.Count = 0 Then Exit Sub
             If e.Y < grdData.Rows(0).Bottom Then

@@ -74,7 +74,7 @@ Namespace ListViews
             End Get
         End Property
 
-        Public ReadOnly Property Item(ByVal Idx As Integer) As PRListViewItemCell
+        Default Public ReadOnly Property Item(ByVal Idx As Integer) As PRListViewItemCell
             Get
                 ' Idx is a column-collection index from 0 to Count - 1. The cell is given grid
                 ' coordinates shifted by one for the header row and the ID column.
@@ -82,7 +82,7 @@ Namespace ListViews
                 Return New PRListViewItemCell(PRListView, Index + 1, Idx + 1)
             End Get
         End Property
-        Public ReadOnly Property Item(ByVal FieldNameOrKey As String) As PRListViewItemCell
+        Default Public ReadOnly Property Item(ByVal FieldNameOrKey As String) As PRListViewItemCell
             Get
                 ' Matches either FieldName or Key, first match first.
                 Dim ColIdx As Integer = PRListView.Columns.GetItemIndex(FieldNameOrKey)

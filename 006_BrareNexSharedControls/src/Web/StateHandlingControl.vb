@@ -24,24 +24,24 @@ Public Class StateHandlingControl
         End Get
     End Property
 
-    Public Function GetState() As StateObject
-        Return New StateObject(Me.Value)
+    Public Function GetState() As StateSerializer
+        Return New StateSerializer(Me.Value)
     End Function
 
-    Public Sub SetState(value As StateObject)
+    Public Sub SetState(value As StateSerializer)
         Me.Value = value.ToString
     End Sub
 
     Private Sub SetProperty(ByVal PropertyName As String, ByVal Value As Object)
         ' Read-modify-write: the whole Value is parsed, one key is set, and all of it is written
         ' back, so other keys survive.
-        Dim sState As New StateObject(Me.Value)
+        Dim sState As New StateSerializer(Me.Value)
         sState.SetValue(PropertyName, Value)
         Me.Value = sState.ToString
     End Sub
 
     Private Function GetProperty(ByVal PropertyName As String, Optional ByVal DefaultValue As String = "") As Object
-        Dim sState As New StateObject(Me.Value)
+        Dim sState As New StateSerializer(Me.Value)
         Return sState.GetValue(PropertyName, DefaultValue)
 
     End Function

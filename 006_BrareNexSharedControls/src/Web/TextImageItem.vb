@@ -353,20 +353,26 @@ Public Class TextImageItem
         ' cell first and the text cell second.
         Select Case TextImageRelation
             Case TextImageRelation.TextAboveImage
-                tblMain.Rows.Add(tcText)
-                tblMain.Rows.Add(tcImage)
+                tblMain.Rows.Add(NewRow(tcText))
+                tblMain.Rows.Add(NewRow(tcImage))
             Case TextImageRelation.ImageBeforeText
-                tblMain.Rows.Add(tcImage, tcText)
+                tblMain.Rows.Add(NewRow(tcImage, tcText))
             Case TextImageRelation.TextBeforeImage
-                tblMain.Rows.Add(tcText, tcImage)
+                tblMain.Rows.Add(NewRow(tcText, tcImage))
             Case Else
-                tblMain.Rows.Add(tcImage)
-                tblMain.Rows.Add(tcText)
+                tblMain.Rows.Add(NewRow(tcImage))
+                tblMain.Rows.Add(NewRow(tcText))
         End Select
         ' Removes any content declared inside the tag, leaving the table as the only child.
         Me.Controls.Clear()
         Me.Controls.Add(tblMain)
     End Sub
+
+    Private Shared Function NewRow(ByVal ParamArray Cells() As TableCell) As TableRow
+        Dim Row As New TableRow
+        Row.Cells.AddRange(Cells)
+        Return Row
+    End Function
 
 End Class
 End Namespace

@@ -23,10 +23,10 @@ Partial Class DateValueCell
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.OperatorSelector1 = New BrareNex.SharedControls.FilterEngines.CellEditors.OperatorSelector
+        Me.OperatorSelector1 = New BrareNex.SharedControls.OperatorSelector
         Me.Panel1 = New System.Windows.Forms.Panel
-        Me.dtpFrom = New BrareNex.SharedControls.FilterEngines.CellEditors.PRDateTimePicker
-        Me.dtpTo = New BrareNex.SharedControls.FilterEngines.CellEditors.PRDateTimePicker
+        Me.dtpFrom = New BrareNex.SharedControls.PRDateTimePicker
+        Me.dtpTo = New BrareNex.SharedControls.PRDateTimePicker
         Me.Panel1.SuspendLayout()
         CType(Me.dtpFrom, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.dtpTo, System.ComponentModel.ISupportInitialize).BeginInit()

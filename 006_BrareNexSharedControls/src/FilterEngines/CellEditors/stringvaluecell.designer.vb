@@ -24,8 +24,8 @@ Partial Class StringValueCell
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(StringValueCell))
-        Me.txtData = New BrareNex.PRTextbox()
-        Me.OperatorSelector1 = New BrareNex.SharedControls.FilterEngines.CellEditors.OperatorSelector()
+        Me.txtData = New BrareNex.SharedControls.PRTextbox()
+        Me.OperatorSelector1 = New BrareNex.SharedControls.OperatorSelector()
         CType(Me.txtData, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '

@@ -53,7 +53,7 @@ Namespace FilterEngines.FilterFieldValueTypes
       End Get
     End Property
 
-    Friend Shadows ReadOnly Property FilterField() As FilterField
+    Friend Shadows ReadOnly Property FilterField() As FilterField Implements IFilterFieldValueGeneric.FilterField
       Get
         Return MyBase.FilterField
       End Get

@@ -8,6 +8,7 @@ Friend Interface IFilterFieldValueGeneric
   ''' </summary>
   Property Value2() As Object
   ReadOnly Property DataType() As SqlDbType
+  ReadOnly Property FilterField() As FilterField
 
   'Methods
   Sub RemoveMe()

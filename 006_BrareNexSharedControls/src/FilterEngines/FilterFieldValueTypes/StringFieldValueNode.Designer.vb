@@ -27,7 +27,7 @@ Partial Class StringFieldValueNode
         Me.panClose = New System.Windows.Forms.Panel
         Me.lnkClose = New System.Windows.Forms.LinkLabel
         Me.txtData = New Syncfusion.Windows.Forms.Tools.TextBoxExt
-        Me.OperatorSelector1 = New BrareNex.SharedControls.FilterEngines.OperatorSelector
+        Me.OperatorSelector1 = New BrareNex.SharedControls.OperatorSelector
         Me.panClose.SuspendLayout()
         CType(Me.txtData, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
@@ -91,7 +91,7 @@ Partial Class StringFieldValueNode
     Friend WithEvents panClose As System.Windows.Forms.Panel
     Friend WithEvents lnkClose As System.Windows.Forms.LinkLabel
     Friend WithEvents txtData As Syncfusion.Windows.Forms.Tools.TextBoxExt
-    Friend WithEvents OperatorSelector1 As BrareNex.SharedControls.FilterEngines.OperatorSelector
+    Friend WithEvents OperatorSelector1 As BrareNex.SharedControls.OperatorSelector
 
 End Class
 
