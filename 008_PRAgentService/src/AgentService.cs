@@ -67,11 +67,15 @@ namespace PRAgentService
             }
             Context = null;
         }
+        // The timer and the watcher raise their events on pool threads: one at a time, so a load
+        // of the work folder cannot overlap a run that is writing its task list.
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         private void TimeChecker_Tick(object sender, EventArgs e)
         {
             CheckTasks();
         }
 
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         private void FileChecker_Changed(object sender, FileSystemEventArgs e)
         {
             ProcessWorkFolder(true);
