@@ -76,7 +76,8 @@ namespace BrareNex.ServerAgent
         {
             if (!Context.BusyExecuting)
             {
-                Context.ListTasklists();
+                // A list the service is writing just now is read on a later tick.
+                try { Context.ListTasklists(); } catch (IOException) { return; }
                 if (!Context.UseWindowsService && Context.CheckTasks())
                 {
                     Context.BusyExecuting = true;
