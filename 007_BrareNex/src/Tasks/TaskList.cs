@@ -152,7 +152,7 @@ namespace BrareNex.Tasks
 				if (Context.Cancel) return;
 
 				//Simple as that
-				TaskArgs args = new TaskArgs() { Context = Context, IsScheduled = false, TaskList = this, TargetFilename = Task.CustomParameter };
+				TaskArgs args = new TaskArgs() { Context = Context, IsScheduled = false, TaskList = this, TargetFilename = Task.CustomParameter, Impersonation = Context.Impersonation };
 				Task.CustomParameter = "";
 				Result rslt = Task.Execute(args);
 
