@@ -49,6 +49,15 @@ namespace BrareNex.Tasks.Tests
         }
 
         [Fact]
+        public void LogWriterWritesItsLinesToASqlTable()
+        {
+            Assert.Equal(TaskStatusEnum.Success, env.Run(Step(SplitOn.Whole, "CREATE TABLE AgentLog (dtmLog datetime, Result varchar(20), Message varchar(200), DataRecord varchar(100))")).Status);
+            var log = new BrareNex.Common.LogWriter() { LogTarget = BrareNex.Common.LogWriter.LogTargetEnum.SQL_Server, SqlConnectionString = sql.ConnectionString("Sales"), SqlTableName = "AgentLog" };
+            log.Write(BrareNex.Common.LogWriter.LogResultEnum.Error, "Nightly", "Disk full");
+            Assert.Equal("Error|Disk full|Nightly", sql.Scalar("Sales", "SELECT Result || '|' || Message || '|' || DataRecord FROM AgentLog WHERE dtmLog IS NOT NULL"));
+        }
+
+        [Fact]
         public void ExecuteSqlRollsBackItsTransactionOnError()
         {
             Assert.Equal(TaskStatusEnum.Success, env.Run(Step(SplitOn.Whole, "CREATE TABLE T (ID int)")).Status);
@@ -56,7 +65,10 @@ namespace BrareNex.Tasks.Tests
 
             var tran = Step(SplitOn.Lines, script);
             tran.UseTransaction = true;
-            Assert.Equal(TaskStatusEnum.Failed_Error, env.Run(tran).Status);
+            var failed = env.Run(tran);
+            Assert.Equal(TaskStatusEnum.Failed_Error, failed.Status);
+            // The database's own message comes back through the step's error path.
+            Assert.Contains("no such table: Missing", failed.Message + failed.Exception?.Message + tran.LastStatus);
             Assert.Equal(0L, Convert.ToInt64(sql.Scalar("Sales", "SELECT COUNT(*) FROM T")));
 
             Assert.Equal(TaskStatusEnum.Failed_Error, env.Run(Step(SplitOn.Lines, script)).Status);
