@@ -22,6 +22,8 @@ PROJECTS=(
   006_BrareNexSharedControls/src/BrareNexSharedControls.vbproj
   005_BrareNexServerAgent/src/BrareNex.ServerAgent.csproj
   008_PRAgentService/src/PRAgentService.csproj
+  examples/DorteRixBarsExample/DorteRixBarsExample.csproj
+  examples/SharedControlsExample/SharedControlsExample.vbproj
   stubs/DevComponents/DotNetBar/DevComponents.DotNetBar2.csproj
   stubs/SqlServer/SqlServerStandIn.csproj
 )
@@ -31,6 +33,7 @@ TESTS=(
   tests/BrareNex.DataServices.Tests/BrareNex.DataServices.Tests.csproj
   tests/BrareNex.Tasks.Tests/BrareNex.Tasks.Tests.csproj
   tests/DorteRix.Controls.Bars.Tests/DorteRix.Controls.Bars.Tests.csproj
+  tests/BrareNexSharedControls.Tests/BrareNexSharedControls.Tests.vbproj
   tests/BrareNex.ServerAgent.Tests/BrareNex.ServerAgent.Tests.csproj
 )
 

@@ -168,6 +168,20 @@ Imports BrareNex.Common.Extensions
         ' the source.
         Me.Value = Src.Value
     End Sub
+    ''' <summary>
+    ''' The field as a Common.Data.Field, the reverse of New(Field).
+    ''' </summary>
+    Public Function ToFieldNew() As BrareNex.Common.Data.Field
+        Dim Fld As New BrareNex.Common.Data.Field With {.FieldName = FieldName, .DataType = DataType, .Text = Text,
+            .DisplayFormat = DisplayFormat, .DefaultValue = DefaultValue, .Tag = Tag, .LookupTableNo = LookupTableNo,
+            .LookupFieldName = LookupFieldName, .EnforceDataTypeOnValue = EnforceDataTypeOnValue}
+        Fld.initNullable(AllowNull, NullValueText)
+        ' Field counts 0 updatable, 1 read-only, 2 insert-only.
+        Fld.Updatable = {0, 2, 1}(Updatable)
+        If CanImport Then Fld.Options.Add(Common.Data.FieldOptionEnum.Importable)
+        Fld.Value = Value
+        Return Fld
+    End Function
 End Class
 
 

@@ -40,6 +40,17 @@ Public NotInheritable Class OperatorExt
         End Select
     End Function
 
+    ''' <summary>
+    ''' The operator's text followed by the value, drawn on a bitmap Width pixels wide for a grid cell.
+    ''' </summary>
+    Public Function ToImage(Value As String, Width As Integer) As System.Drawing.Image
+        Dim Bmp As New System.Drawing.Bitmap(Width, 16)
+        Using G = System.Drawing.Graphics.FromImage(Bmp), F As New System.Drawing.Font("Tahoma", 8.25!)
+            G.DrawString(Text & " " & Value, F, System.Drawing.Brushes.Black, 0, 1)
+        End Using
+        Return Bmp
+    End Function
+
     Public Overrides Function Equals(obj As Object) As Boolean
         Dim other = TryCast(obj, OperatorExt)
         Return other IsNot Nothing AndAlso other.Value = Value

@@ -521,7 +521,8 @@ Public Class AttachmentBrowser
         End If
         tmpItem.Populate(Row, True)
 
-        RaiseEvent AddedDocument(Me, New ListViews.PopulateEventArgs(tmpItem, Row, tmpItem.Index, lvwData.Items.Count))
+        ' The same handling as a listed row: the document object is made here or by the host.
+        lvwData_LoadedRowFromTable(lvwData, New ListViews.PopulateEventArgs(tmpItem, Row, tmpItem.Index, lvwData.Items.Count))
         lvwData.AutoSizeColumns()
     End Sub
 

@@ -98,7 +98,7 @@ Public Class RadioList
         End Get
     End Property
     ''' <summary>
-    ''' Returns the first item whose CheckValue equals ID, or Nothing when none matches.
+    ''' Returns the first item whose checked value equals ID, or Nothing when none matches.
     ''' </summary>
     Public Function ItemFor(ByVal ID As Integer) As DevComponents.DotNetBar.Controls.CheckBoxX
         For i = 0 To Me.Count - 1

@@ -178,11 +178,12 @@ namespace BrareNex.Libraries
             get => _IsCompressed;
         }
 
+        private string _FileType = "";
+
         /// <summary>
         /// Gets a string representing the file type from the file extension. 
         /// Returns empty string is there is no extension information
         /// </summary>
-        private string _FileType = "";
         public string FileType { 
             // A type set by the caller (e.g. picked from a list) stands until it is set to "".
             set => _FileType = value;

@@ -34,11 +34,10 @@ Namespace FilterEngines
         Inherits List(Of FilterEngineFieldValue)
 #Region "Item By Value"
         ''' <summary>
-        ''' An Integer argument binds to the inherited index-based Item, not this lookup, so find
-        ''' integer values by calling ItemByValue by name. Returns the first match, or Nothing if
-        ''' none matches.
+        ''' Called by name; an index goes to the inherited Item, which stays the default property.
+        ''' Returns the first match, or Nothing if none matches.
         ''' </summary>
-        Default Public ReadOnly Property ItemByValue(ItemValue As Object) As FilterEngineFieldValue
+        Public ReadOnly Property ItemByValue(ItemValue As Object) As FilterEngineFieldValue
             Get
                 For i As Integer = 0 To Me.Count - 1
                     If CompareObject(ItemValue, Me(i).Value) Then

@@ -730,6 +730,8 @@ Public Class FilterEngine
         Public Property Parent As FilterEngineFieldExt = Nothing
 
 
+        ' The base constructor's initial values reach these setters before Node is set; the
+        ' constructor below applies the real ones.
         Public Overrides Property Checked As Boolean
             Get
                 ' Only CheckEnum.Checked counts as checked. The code here only ever sets child
@@ -737,6 +739,7 @@ Public Class FilterEngine
                 Return (Node.Checked = CheckEnum.Checked)
             End Get
             Set(ByVal value As Boolean)
+                If Node Is Nothing Then Exit Property
                 Node.Checked = value.ToValue(CheckEnum.Checked, CheckEnum.Unchecked)
             End Set
         End Property
@@ -747,6 +750,7 @@ Public Class FilterEngine
                 Return CType(Node.Row, C1.Win.C1FlexGrid.RowCol).AllowEditing
             End Get
             Set(ByVal value As Boolean)
+                If Node Is Nothing Then Exit Property
                 CType(Node.Row, C1.Win.C1FlexGrid.RowCol).AllowEditing = value
                 If Not value Then ForeColor = Color.Gray
             End Set
@@ -758,6 +762,7 @@ Public Class FilterEngine
                 Return CType(Node.Row, C1.Win.C1FlexGrid.RowCol).StyleDisplay.Font.Bold
             End Get
             Set(ByVal value As Boolean)
+                If Node Is Nothing Then Exit Property
                 MyBase.FontBold = value
                 CType(Node.Row, C1.Win.C1FlexGrid.RowCol).StyleNew.Font = New Font(CType(Node.Row, C1.Win.C1FlexGrid.RowCol).StyleFixedDisplay.Font, FontStyle.Bold)
             End Set
@@ -769,6 +774,7 @@ Public Class FilterEngine
                 Return MyBase.HasAccess
             End Get
             Set(ByVal value As Boolean)
+                If Node Is Nothing Then Exit Property
                 MyBase.HasAccess = value
                 Enabled = value
                 If Not value Then
@@ -790,6 +796,7 @@ Public Class FilterEngine
                 Return CType(Node.Row, C1.Win.C1FlexGrid.RowCol).Grid.GetDataDisplay(Node.Row.Index, bIsMerged)
             End Get
             Set(ByVal value As String)
+                If Node Is Nothing Then Exit Property
                 With CType(CType(Node.Row, C1.Win.C1FlexGrid.RowCol).Grid, C1.Win.C1FlexGrid.C1FlexGridBase)
                     .SetData(Node.Row.Index, 0, value)
                 End With
@@ -801,6 +808,7 @@ Public Class FilterEngine
                 Return CType(Node.Row, C1.Win.C1FlexGrid.RowCol).StyleDisplay.ForeColor
             End Get
             Set(ByVal value As Color)
+                If Node Is Nothing Then Exit Property
                 CType(Node.Row, C1.Win.C1FlexGrid.RowCol).StyleNew.ForeColor = value
             End Set
         End Property
@@ -810,6 +818,7 @@ Public Class FilterEngine
                 Return CType(Node.Row, C1.Win.C1FlexGrid.RowCol).Visible
             End Get
             Set(ByVal value As Boolean)
+                If Node Is Nothing Then Exit Property
                 CType(Node.Row, C1.Win.C1FlexGrid.RowCol).Visible = value
             End Set
         End Property

@@ -190,7 +190,7 @@ namespace DevComponents.DotNetBar
 
 namespace DevComponents.DotNetBar.Controls
 {
-    /// <summary>A check box; CheckBoxStyle RadioButton makes it a radio button among the radio CheckBoxX of its container.</summary>
+    /// <summary>A check box; CheckBoxStyle RadioButton makes it a radio button among the radio CheckBoxX of its container; markup in its text is shown as plain text.</summary>
     public class CheckBoxX : CheckBox
     {
         eCheckBoxStyle style;
@@ -231,17 +231,17 @@ namespace DevComponents.DotNetBar.Controls
 
         protected override void OnPaint(PaintEventArgs e)
         {
-            if (!IsRadio) { base.OnPaint(e); return; }
             base.OnPaintBackground(e);
             var box = new Rectangle(0, (Height - 13) / 2, 13, 13);
-            ControlPaint.DrawRadioButton(e.Graphics, box, (Checked ? ButtonState.Checked : ButtonState.Normal) | (Enabled ? 0 : ButtonState.Inactive));
-            TextRenderer.DrawText(e.Graphics, Text, Font, new Rectangle(17, 0, Width - 17, Height), Enabled ? ForeColor : SystemColors.GrayText,
+            var state = (Checked ? ButtonState.Checked : ButtonState.Normal) | (Enabled ? 0 : ButtonState.Inactive);
+            if (IsRadio) ControlPaint.DrawRadioButton(e.Graphics, box, state); else ControlPaint.DrawCheckBox(e.Graphics, box, state);
+            TextRenderer.DrawText(e.Graphics, Markup.Strip(Text), Font, new Rectangle(17, 0, Width - 17, Height), Enabled ? ForeColor : SystemColors.GrayText,
                 TextFormatFlags.VerticalCenter | TextFormatFlags.Left | TextFormatFlags.WordBreak);
             if (Focused && ShowFocusCues) ControlPaint.DrawFocusRectangle(e.Graphics, new Rectangle(16, 1, Width - 17, Height - 2));
         }
     }
 
-    /// <summary>A text box that shows WatermarkText in grey while it is empty.</summary>
+    /// <summary>A text box that shows WatermarkText (markup as plain text) in grey while it is empty.</summary>
     public class TextBoxX : TextBox
     {
         string watermark = "";
@@ -255,8 +255,8 @@ namespace DevComponents.DotNetBar.Controls
             base.WndProc(ref m);
             if (m.Msg == 0x000F && watermark.Length > 0 && TextLength == 0 && (WatermarkBehavior == eWatermarkBehavior.HideNonEmpty || !Focused))
                 using (var g = CreateGraphics())
-                    TextRenderer.DrawText(g, watermark, Font, ClientRectangle, SystemColors.GrayText, BackColor,
-                        TextAlign == HorizontalAlignment.Right ? TextFormatFlags.Right : TextAlign == HorizontalAlignment.Center ? TextFormatFlags.HorizontalCenter : TextFormatFlags.Left);
+                    TextRenderer.DrawText(g, Markup.Strip(watermark), Font, ClientRectangle, SystemColors.GrayText, BackColor, (Multiline ? TextFormatFlags.WordBreak : 0) |
+                        (TextAlign == HorizontalAlignment.Right ? TextFormatFlags.Right : TextAlign == HorizontalAlignment.Center ? TextFormatFlags.HorizontalCenter : TextFormatFlags.Left));
         }
 
         protected override void OnTextChanged(EventArgs e) { base.OnTextChanged(e); Invalidate(); }

@@ -94,8 +94,12 @@ namespace DevComponents.Editors.DateTimeAdv
     }
 
     /// <summary>A date box: typed text is read on leaving; the arrow (unless its click is cancelled) drops a calendar; the clear button empties it.</summary>
-    public class DateTimeInput : Control
+    public class DateTimeInput : Control, System.ComponentModel.ISupportInitialize
     {
+        // While the designer sets the properties, ValueChanged waits.
+        bool initializing;
+        public void BeginInit() { initializing = true; }
+        public void EndInit() { initializing = false; }
         readonly CheckBox check = new CheckBox { Dock = DockStyle.Left, Width = 18, Visible = false };
         readonly DotNetBar.Controls.TextBoxX box = new DotNetBar.Controls.TextBoxX { Dock = DockStyle.Fill, BorderStyle = BorderStyle.None };
         readonly Button clear = new Button { Dock = DockStyle.Right, Width = 18, Text = "×", FlatStyle = FlatStyle.Flat, Visible = false, TabStop = false };
@@ -151,14 +155,14 @@ namespace DevComponents.Editors.DateTimeAdv
                 this.value = value;
                 isEmpty = false;
                 ShowText();
-                if (changed) ValueChanged?.Invoke(this, EventArgs.Empty);
+                if (changed && !initializing) ValueChanged?.Invoke(this, EventArgs.Empty);
             }
         }
 
         public bool IsEmpty
         {
             get => isEmpty;
-            set { if (isEmpty == value) return; isEmpty = value; ShowText(); ValueChanged?.Invoke(this, EventArgs.Empty); }
+            set { if (isEmpty == value) return; isEmpty = value; ShowText(); if (!initializing) ValueChanged?.Invoke(this, EventArgs.Empty); }
         }
 
         string Pattern =>

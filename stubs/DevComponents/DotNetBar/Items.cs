@@ -147,12 +147,14 @@ namespace DevComponents.DotNetBar
             target.Clear();
             foreach (var item in items)
             {
-                if (item.BeginGroup && target.Count > 0) target.Add(new ToolStripSeparator { Available = item.Visible });
-                target.Add(Create(item, inMenu));
+                // Every item after the first gets a separator, shown while the item is visible and begins a group.
+                var group = target.Count > 0 ? new ToolStripSeparator() : null;
+                if (group != null) target.Add(group);
+                target.Add(Create(item, inMenu, group));
             }
         }
 
-        static ToolStripItem Create(BaseItem item, bool inMenu)
+        static ToolStripItem Create(BaseItem item, bool inMenu, ToolStripSeparator group)
         {
             ToolStripItem view;
             if (item is LabelItem) view = new ToolStripLabel();
@@ -169,15 +171,16 @@ namespace DevComponents.DotNetBar
             else if (!(view is ToolStripLabel)) view.Click += (s, e) => item.PerformClick();
             view.ImageScaling = ToolStripItemImageScaling.None;
             view.Tag = item;
-            Sync(item, view);
-            EventHandler changed = (s, e) => Sync(item, view);
+            Sync(item, view, group);
+            EventHandler changed = (s, e) => Sync(item, view, group);
             item.Changed += changed;
             view.Disposed += (s, e) => item.Changed -= changed;
             return view;
         }
 
-        static void Sync(BaseItem item, ToolStripItem view)
+        static void Sync(BaseItem item, ToolStripItem view, ToolStripSeparator group)
         {
+            if (group != null) group.Available = item.Visible && item.BeginGroup;
             view.Name = item.Name;
             view.Text = Markup.Strip(item.Text);
             view.Image = item.Image;
@@ -194,7 +197,8 @@ namespace DevComponents.DotNetBar
                 view.TextImageRelation = b.ImagePosition == eImagePosition.Top ? TextImageRelation.ImageAboveText
                     : b.ImagePosition == eImagePosition.Bottom ? TextImageRelation.TextAboveImage
                     : b.ImagePosition == eImagePosition.Right ? TextImageRelation.TextBeforeImage : TextImageRelation.ImageBeforeText;
-                if (!b.FixedSize.IsEmpty) { view.AutoSize = false; view.Size = b.FixedSize; }
+                view.AutoSize = b.FixedSize.IsEmpty;
+                if (!b.FixedSize.IsEmpty) view.Size = b.FixedSize;
             }
             if (item is LabelItem l)
             {
@@ -204,7 +208,9 @@ namespace DevComponents.DotNetBar
                 view.Padding = new Padding(l.PaddingLeft, l.PaddingTop, l.PaddingRight, l.PaddingBottom);
                 view.TextAlign = l.TextAlignment == StringAlignment.Far ? ContentAlignment.MiddleRight
                     : l.TextAlignment == StringAlignment.Center ? ContentAlignment.MiddleCenter : ContentAlignment.MiddleLeft;
+                view.AutoSize = true;
             }
+            (view.Owner?.Parent as ItemPanel)?.Fit(view);
         }
     }
 
@@ -252,22 +258,23 @@ namespace DevComponents.DotNetBar
 
         protected override void OnResize(EventArgs e) { base.OnResize(e); OnItemsShown(); }
 
-        protected override void OnItemsShown()
+        protected override void OnItemsShown() { foreach (ToolStripItem view in Strip.Items) Fit(view); }
+
+        /// <summary>Vertical: stretches an item to the panel's width at its natural height (measured again whenever its item changes).</summary>
+        internal void Fit(ToolStripItem view)
         {
-            if (orientation != eOrientation.Vertical) return;
-            foreach (ToolStripItem view in Strip.Items)
-            {
-                if (view is ToolStripSeparator) continue;
-                var height = view.AutoSize ? view.GetPreferredSize(Size.Empty).Height : view.Height;
-                view.AutoSize = false;
-                view.TextAlign = view.ImageAlign = ContentAlignment.MiddleLeft;
-                view.Size = new Size(Math.Max(10, ClientSize.Width - Strip.Padding.Horizontal - 4), height);
-            }
+            if (orientation != eOrientation.Vertical || view is ToolStripSeparator) return;
+            var height = view.AutoSize ? view.GetPreferredSize(Size.Empty).Height : view.Height;
+            view.AutoSize = false;
+            view.TextAlign = view.ImageAlign = ContentAlignment.MiddleLeft;
+            view.Size = new Size(Math.Max(10, ClientSize.Width - Strip.Padding.Horizontal - 4), height);
         }
     }
 
-    public class Bar : ItemStripHost
+    public class Bar : ItemStripHost, System.ComponentModel.ISupportInitialize
     {
+        public void BeginInit() { }
+        public void EndInit() { }
         public bool AntiAlias { get; set; }
         public eBarType BarType { get; set; }
         public int ItemSpacing { get; set; }

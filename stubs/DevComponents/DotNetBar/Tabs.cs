@@ -50,8 +50,10 @@ namespace DevComponents.DotNetBar
     }
 
     /// <summary>A row (or, aligned Left, a column) of tabs; hidden tabs are not shown.</summary>
-    public class SuperTabStrip : ToolStrip
+    public class SuperTabStrip : ToolStrip, System.ComponentModel.ISupportInitialize
     {
+        public void BeginInit() { }
+        public void EndInit() { }
         SuperTabItem selected;
         int wantedIndex = -1;
         Font tabFont, selectedTabFont;
@@ -133,8 +135,10 @@ namespace DevComponents.DotNetBar
     }
 
     /// <summary>A tab strip over the panels (SuperTabControlPanel) of its tabs.</summary>
-    public class SuperTabControl : Control
+    public class SuperTabControl : Control, System.ComponentModel.ISupportInitialize
     {
+        public void BeginInit() { }
+        public void EndInit() { }
         readonly SuperTabStrip strip = new SuperTabStrip { Dock = DockStyle.Top };
 
         public SuperTabControl()

@@ -3,7 +3,11 @@ namespace Syncfusion.Compression
 {
     public enum CompressionLevel
     {
+        NoCompression = 0,
+        BestSpeed = 1,
+        Normal = 5,
         /// <summary>Smallest output, zlib level 9.</summary>
-        Best = 9
+        Best = 9,
+        BestCompression = Best
     }
 }

@@ -10,6 +10,11 @@ namespace Syncfusion.XlsIO
 
     public enum ExcelSaveType { SaveAsXLS = 0 }
 
+    /// <summary>How a workbook stream is read; the stand-in reads .xlsx packages whatever is asked.</summary>
+    public enum ExcelOpenType { Automatic = 0, SpreadsheetML2007 = 1 }
+
+    public enum ExcelLegendPosition { Bottom = 0, Corner = 1, Top = 2, Right = 3, Left = 4 }
+
     [Flags]
     public enum ExcelExportDataTableOptions
     {
@@ -25,7 +30,8 @@ namespace Syncfusion.XlsIO
     }
 
     /// <summary>Values line up with the callers' own HAlign enum.</summary>
-    public enum ExcelHAlign { General = 0, Left = 1, Center = 2, Right = 3, Fill = 4, Justify = 5, CenterAcrossSelection = 6, Distributed = 7 }
+    public enum ExcelHAlign { General = 0, Left = 1, Center = 2, Right = 3, Fill = 4, Justify = 5, CenterAcrossSelection = 6, Distributed = 7,
+        HAlignGeneral = General, HAlignLeft = Left, HAlignCenter = Center, HAlignRight = Right }
 
     /// <summary>Values line up with the callers' own VAlign enum.</summary>
     public enum ExcelVAlign { Top = 0, Center = 1, Bottom = 2, Justify = 3, Distributed = 4 }

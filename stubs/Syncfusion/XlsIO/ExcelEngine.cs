@@ -18,16 +18,29 @@ namespace Syncfusion.XlsIO
     public interface IApplication
     {
         Workbooks Workbooks { get; }
+        /// <summary>Zip level of the saved packages.</summary>
+        Syncfusion.Compression.CompressionLevel CompressionLevel { get; set; }
     }
 
     internal class Application : IApplication
     {
-        public Workbooks Workbooks { get; } = new Workbooks();
+        public Application() { Workbooks = new Workbooks(this); }
+        public Workbooks Workbooks { get; }
+        public Syncfusion.Compression.CompressionLevel CompressionLevel { get; set; } = Syncfusion.Compression.CompressionLevel.Normal;
     }
 
     public class Workbooks
     {
         private readonly List<Workbook> _open = new List<Workbook>();
+        private readonly Application _app;
+        internal Workbooks(Application app) { _app = app; }
+
+        public IWorkbook Open(Stream Source, ExcelOpenType OpenType, ExcelVersion Version)
+        {
+            var wb = Track(new Workbook(new ExcelPackage(Source)));
+            wb.Version = Version;
+            return wb;
+        }
 
         public IWorkbook Open(string Filename, ExcelVersion Version)
         {
@@ -56,7 +69,7 @@ namespace Syncfusion.XlsIO
             return Create(names);
         }
 
-        private Workbook Track(Workbook wb) { _open.Add(wb); return wb; }
+        private Workbook Track(Workbook wb) { wb.App = _app; _open.Add(wb); return wb; }
 
         internal void CloseAll()
         {
@@ -72,6 +85,7 @@ namespace Syncfusion.XlsIO
         void Save();
         void SaveAs(string Filename);
         void SaveAs(string Filename, ExcelSaveType SaveType);
+        void SaveAs(Stream Target, ExcelSaveType SaveType);
         void Close(bool SaveChanges);
     }
 
@@ -83,9 +97,17 @@ namespace Syncfusion.XlsIO
 
         public Workbook(ExcelPackage pkg) { _pkg = pkg; Worksheets = new Worksheets(pkg); }
 
-        public void Save() { _pkg.Save(); }
-        public void SaveAs(string Filename) { _pkg.SaveAs(new FileInfo(Filename)); }
+        internal Application App;
+
+        private ExcelPackage Pkg
+        {
+            get { if (App != null) _pkg.Compression = (OfficeOpenXml.CompressionLevel)(int)App.CompressionLevel; return _pkg; }
+        }
+
+        public void Save() { Pkg.Save(); }
+        public void SaveAs(string Filename) { Pkg.SaveAs(new FileInfo(Filename)); }
         public void SaveAs(string Filename, ExcelSaveType SaveType) { SaveAs(Filename); }
+        public void SaveAs(Stream Target, ExcelSaveType SaveType) { Pkg.SaveAs(Target); }
 
         public void Close(bool SaveChanges)
         {

@@ -25,7 +25,11 @@ namespace Syncfusion.XlsIO
         /// <summary>Text of the first cell. A set text is stored as a number or date when it reads as one, unless strings are preserved.</summary>
         string Value { get; set; }
         object Value2 { get; set; }
-        string Text { get; }
+        /// <summary>Text of the first cell; a set text is stored as text.</summary>
+        string Text { get; set; }
+        /// <summary>Height of the range's first row in points.</summary>
+        double RowHeight { get; set; }
+        void Merge(bool CheckForData);
         string NumberFormat { get; set; }
         bool IsStringsPreserved { get; set; }
         int IndentLevel { get; set; }
@@ -128,7 +132,9 @@ namespace Syncfusion.XlsIO.Implementation
         }
 
         public object Value2 { get => First.Value; set => Cells.Value = value; }
-        public string Text => First.Text;
+        public string Text { get => First.Text; set => Cells.Value = value; }
+        public double RowHeight { get => Ws.Sheet.Row(Row).Height; set => Ws.Sheet.Row(Row).Height = value; }
+        public void Merge(bool CheckForData) { Cells.Merge = true; }
         public string NumberFormat { get => First.Style.Numberformat.Format; set => Cells.Style.Numberformat.Format = value; }
         public bool IsStringsPreserved { get => _preserved ?? Ws.IsStringsPreserved; set => _preserved = value; }
         public int IndentLevel { get => First.Style.Indent; set => Cells.Style.Indent = value; }
@@ -219,12 +225,21 @@ namespace Syncfusion.XlsIO
     using Syncfusion.XlsIO.Implementation;
 
     /// <summary>Font and fill of a range.</summary>
-    public class CellStyle
+    public interface IExtendedFormat
+    {
+        CellFont Font { get; }
+        Color Color { get; set; }
+        ExcelHAlign HorizontalAlignment { get; set; }
+    }
+
+    public class CellStyle : IExtendedFormat
     {
         private readonly RangeImpl _rng;
         internal CellStyle(RangeImpl rng) { _rng = rng; Font = new CellFont(rng); }
 
         public CellFont Font { get; }
+
+        public ExcelHAlign HorizontalAlignment { get => _rng.HorizontalAlignment; set => _rng.HorizontalAlignment = value; }
 
         /// <summary>Solid fill colour.</summary>
         public Color Color

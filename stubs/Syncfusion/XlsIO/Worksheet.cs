@@ -19,6 +19,14 @@ namespace Syncfusion.XlsIO
         DataTable ExportDataTable(IRange Range, ExcelExportDataTableOptions Options);
         void ImportDataTable(DataTable Table, bool IsFieldNameShown, int FirstRow, int FirstColumn);
         void SetColumnWidthInPixels(int Column, int Pixels);
+        /// <summary>Height in pixels; 0 hides the row.</summary>
+        void SetRowHeightInPixels(int Row, int Pixels);
+        void AutofitColumn(int Column);
+        /// <summary>Whole columns by 0-based position.</summary>
+        WorksheetColumns Columns { get; }
+        /// <summary>Cells by address, as Range[Address].</summary>
+        IRange this[string Address] { get; }
+        ChartShapes Charts { get; }
     }
 
     internal class Worksheet : IWorksheet
@@ -46,6 +54,20 @@ namespace Syncfusion.XlsIO
                 return new RangeImpl(this, d.Start.Row, d.Start.Column, d.End.Row, d.End.Column);
             }
         }
+
+        public IRange this[string Address] => Range[Address];
+        public WorksheetColumns Columns => new WorksheetColumns(this);
+        private ChartShapes _charts;
+        public ChartShapes Charts => _charts ?? (_charts = new ChartShapes(this));
+
+        public void SetRowHeightInPixels(int Row, int Pixels)
+        {
+            // Row height is kept in points, 3/4 of a pixel.
+            Sheet.Row(Row).Hidden = Pixels == 0;
+            if (Pixels > 0) Sheet.Row(Row).Height = Pixels * 0.75;
+        }
+
+        public void AutofitColumn(int Column) { Sheet.Column(Column).AutoFit(); }
 
         public void SetColumnWidthInPixels(int Column, int Pixels)
         {
@@ -158,6 +180,14 @@ namespace Syncfusion.XlsIO
                 r++;
             }
         }
+    }
+
+    /// <summary>Whole columns of a sheet by 0-based position.</summary>
+    public class WorksheetColumns
+    {
+        private readonly Worksheet _ws;
+        internal WorksheetColumns(Worksheet ws) { _ws = ws; }
+        public IRange this[int Index] => new RangeImpl(_ws, 1, Index + 1, ExcelPackage.MaxRows, Index + 1);
     }
 
     /// <summary>Hands out ranges by address or by 1-based row and column numbers.</summary>

@@ -9,6 +9,13 @@ namespace BrareNex.Common.Extensions
     /// </summary>
     public static class CollectionsExt
     {
+        /// <summary>Each text in lower case.</summary>
+        public static List<string> ToLower(this IEnumerable<string> Items) => Items.Select(s => s?.ToLower()).ToList();
+
+        /// <summary>Each text trimmed; RemoveEmpty drops the blank ones.</summary>
+        public static List<string> Trim(this IEnumerable<string> Items, bool RemoveEmpty) =>
+            Items.Select(s => (s ?? "").Trim()).Where(s => !RemoveEmpty || s != "").ToList();
+
         /// <summary>Adds the items that the list does not hold yet.</summary>
         public static void AddUniqueRange<T>(this List<T> List, IEnumerable<T> Items)
         {

@@ -1,0 +1,57 @@
+Imports BrareNex.Libraries
+Imports BrareNex.Libraries.TransportObjects
+Imports BrareNex.SharedControls.FilterEngines
+
+Public Class FilterTests
+
+    Private Shared Function Statuses() As DataTable
+        Dim T As New DataTable
+        T.Columns.Add("ID", GetType(Integer)) : T.Columns.Add("Name", GetType(String))
+        T.Rows.Add(3, "Open") : T.Rows.Add(5, "Closed") : T.Rows.Add(7, "On hold")
+        Return T
+    End Function
+
+    <Fact>
+    Sub FilterEngineBuildsSqlFromTickedValues()
+        Dim E As New FilterEngine
+        Dim F = Host(E)
+        Dim Status As New FilterEngineField With {.FieldName = "StatusID", .DataType = SqlDbType.Int, .Text = "Status"}
+        Status.PopulateValues(Statuses(), "ID", "Name")
+        Dim StatusExt = E.Fields.Add(Status)
+        ' The user unticks "Closed" (value 0 is the hidden placeholder row).
+        StatusExt.FieldValues(2).Checked = False
+        Dim Name = E.Fields.Add(New FilterEngineField With {.FieldName = "Name", .DataType = SqlDbType.VarChar, .Text = "Name",
+                                                            .FieldType = FilterFieldTypeEnum.Custom})
+        With CType(Name.FieldValues, FilterEngine.FilterEngineFieldValueCollectionExt).AddString()
+            .Operator = OperatorExt.StartsWith
+            .Value = "Ad"
+        End With
+        Dim Req As New DataListRequest
+        E.BuildSQL(Req)
+        Assert.Equal("((StatusID IN (-1, 3, 7))) AND ((Name LIKE @Name_0))", Req.FilterString)
+        Assert.Equal("Ad%", Req.Parameters(0).Value)
+        E.BuildSQL(Req, ExcludeFields:={" name "})
+        Assert.Equal("((StatusID IN (-1, 3, 7)))", Req.FilterString)
+        Assert.Equal(0, Req.Parameters.Count)
+        F.Close()
+    End Sub
+
+    <Fact>
+    Sub PRFilterEngineBuildsSqlFromTickedValues()
+        Dim E As New PRFilterEngine
+        Dim F = Host(E)
+        Dim Status As New FilterField(FilterFieldTypeEnum.StandardLookup) With {.FieldName = "StatusID", .DataType = SqlDbType.Int, .Text = "Status"}
+        E.Fields.Add(Status)
+        Status.PopulateValues(Statuses(), "ID", "Name")
+        Status.FieldValues.ItemByValue(3).Checked = False
+        Dim Name As New FilterField(FilterFieldTypeEnum.Custom) With {.FieldName = "Name", .DataType = SqlDbType.VarChar, .Text = "Name"}
+        E.Fields.Add(Name)
+        Name.FieldValues.Add("O'Brien", FilterEngines.FilterFieldValueTypes.OperatorTypeEnum.s_Contains)
+        Assert.Equal("((StatusID IN (-1, 5, 7))) AND ((Name LIKE '%O''Brien%'))", E.BuildSQL())
+        Dim Params As DataFields = Nothing
+        Assert.Equal("((StatusID IN (-1, 5, 7))) AND ((Name LIKE @Name_0))", E.BuildSQL(Params))
+        Assert.Equal("%O'Brien%", Params(0).Value)
+        F.Close()
+    End Sub
+
+End Class
