@@ -41,6 +41,8 @@ namespace BrareNex.ServerAgent.Tests
                     Agent.WaitFor(() => new TaskList(Ctx, Path.Combine(a.Work, "Now.tl")).Status.StartsWith("Completed on"), 30);
                     Assert.False(File.Exists(Path.Combine(a.Work, "Now", "old.tmp")));
 
+                    // The service turns its watcher back on just after the list's last save.
+                    System.Threading.Thread.Sleep(1000);
                     var Due = CleanList(Ctx, "Due", a.Work);
                     Due.Schedule.Interval = IntervalEnum.Minutes_05;
                     Due.Schedule.dtmLastExecuted = DateTime.Now.AddMinutes(-10);
