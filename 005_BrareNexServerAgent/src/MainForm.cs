@@ -150,6 +150,8 @@ namespace BrareNex.ServerAgent
                 // OK hands back a new object and Cancel the one given; the result itself is not
                 // read, as Mono turns the editor's hide-on-OK into no result.
                 Editor.ShowDialog(this);
+                // Mono leaves this window disabled after a dialog that cancels its closing and hides.
+                Enabled = true;
                 var NewTask = Editor.DataObj;
                 if (NewTask == null || NewTask == Task) return;
                 if (Task == null)

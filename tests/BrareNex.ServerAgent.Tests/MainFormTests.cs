@@ -77,6 +77,7 @@ namespace BrareNex.ServerAgent.Tests
                 f.ShowTasklists("Files");
                 Agent.Answer<TaskEditor>(() => f.AddTask_Click(null, null), ed => NewDeleteTask(ed, "First", "/tmp/a.tmp"));
                 Agent.Answer<TaskEditor>(() => f.AddTask_Click(null, null), ed => NewDeleteTask(ed, "Second", "/tmp/b.tmp"));
+                Assert.True(f.Enabled);
                 var List = new TaskList(f.Context, Path.Combine(a.Work, "Files.tl"));
                 Assert.Equal("", a.Errors);
                 Assert.Equal(new[] { "0:First", "1:Second" }, List.Tasks.Select(t => t.ID + ":" + t.Name));
