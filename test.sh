@@ -42,25 +42,23 @@ for p in "${PROJECTS[@]}" "${TESTS[@]}"; do
   dotnet build "$p" -c Release -nologo -v q -clp:ErrorsOnly || exit 1
 done
 
-# Windows and controls need an X display.
-if [ -z "${DISPLAY:-}" ]; then
-  Xvfb :99 -screen 0 1280x1024x24 >/dev/null 2>&1 & XVFB=$!
-  export DISPLAY=:99; sleep 1
-fi
+# Windows and controls need an X display: without one, each test assembly gets its own Xvfb.
+XRUN=()
+[ -z "${DISPLAY:-}" ] && XRUN=(xvfb-run -a -s "-screen 0 1280x1024x24")
 
 RUNNER="$(dotnet nuget locals global-packages -l | sed 's/^[^:]*: *//')/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 total=0; failed=0; rc=0
 for p in "${TESTS[@]}"; do
   name="$(basename "${p%.*}")"
   dll="$(dirname "$p")/bin/Release/net48/$name.dll"
-  out="$(mono "$RUNNER" "$dll" -parallel none -noshadow 2>&1)"; r=$?
+  out="$("${XRUN[@]}" mono "$RUNNER" "$dll" -parallel none -noshadow 2>&1)"; r=$?
   echo "$out"
   line="$(echo "$out" | grep -E 'Total: [0-9]+' | tail -1)"
   t=$(echo "$line" | sed -E 's/.*Total: ([0-9]+).*/\1/'); f=$(echo "$line" | sed -E 's/.*Failed: ([0-9]+).*/\1/')
   e=$(echo "$line" | sed -E 's/.*Errors: ([0-9]+).*/\1/')
   total=$((total + ${t:-0})); failed=$((failed + ${f:-0} + ${e:-0}))
+  [ -z "$line" ] && failed=$((failed + 1))
   [ $r -ne 0 ] || [ -z "$line" ] && rc=1
 done
-[ -n "${XVFB:-}" ] && kill "$XVFB" 2>/dev/null
 echo "$((total - failed)) passed, $failed failed"
 exit $rc
