@@ -1,4 +1,4 @@
-// Stand-in for Syncfusion Compression (not served by any registry): the one level its callers name, with the zlib number it stands for.
+// Stand-in for Syncfusion Compression (not served by any registry): the levels its callers name, each with the zlib number it stands for.
 namespace Syncfusion.Compression
 {
     public enum CompressionLevel

@@ -21,7 +21,6 @@ namespace BrareNex.Common.Data
         // Names the callers use for the members above.
         IsPrimaryKey = Primary_Key,
         GenerateNewValueOnInsert = Generate_New_Value,
-        BoundImportTable = Importable,
         DoNOTDisplay = Hidden,
         HasSecurity = FilterEngine_Secure,
 

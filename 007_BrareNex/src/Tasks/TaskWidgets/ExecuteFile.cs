@@ -1,37 +1,21 @@
-using BrareNex;
 using BrareNex.ActionWidgets;
 using BrareNex.Common.Extensions;
-using BrareNex.Libraries;
 using System;
 using System.Data;
-using System.Net;
 
 namespace BrareNex.Tasks.TaskWidgets
 {
-    /// <summary>
-    /// An Action Widget that allows the execution of an external file.
-    /// </summary>
-    [Serializable]
-    public class ExecuteFile : BrareNex.ActionWidgets.ExecuteFile, IActionTask
+    [Serializable()]
+    public class ExecuteFile : ActionWidgets.ExecuteFile, IActionTask
     {
-        /// <summary>
-        /// Held only during one Execute call so Progress and GetImpersonation can reach the task
-        /// args.
-        /// </summary>
         [NonSerialized]
-        private TaskArgs CurrentArgs;
+        private TaskArgs CurrentArgs = null;
 
-        /// <summary>
-        /// Method used to execute the Widget with the given TaskArgs, which
-		/// include anything that the widget needs to execute.
-		/// </summary>
-        /// <param name="args">The args provided by the IActionTask</param>
-        /// <returns>A result that indicates whether the execution was successful or not.</returns>
         public Result Execute(TaskArgs args)
         {
             try
             {
-                this.CurrentArgs = args;
+                CurrentArgs = args;
                 return Execute();
             }
             catch (Exception ex)
@@ -40,45 +24,34 @@ namespace BrareNex.Tasks.TaskWidgets
             }
             finally
             {
-                this.CurrentArgs = null;
+                CurrentArgs = null;
             }
-        }
-
-        protected override NetworkCredential GetImpersonation()
-        {
-            // Without args, or when impersonation is off, null is returned and the base class runs
-            // under the current account.
-            if (CurrentArgs?.Impersonate ?? false)
-                return CurrentArgs.Impersonation;
-                
-            return null;
         }
 
         protected override bool Progress(int Percent, string Message, TaskStatusEnum Status = TaskStatusEnum.Executing)
         {
-            var output = base.Progress(Percent, Message, Status);
-            // Progress relies on CurrentArgs, so it must only be raised while Execute(TaskArgs) is
-            // running.
+            bool rv = base.Progress(Percent, Message, Status);
             CurrentArgs.TaskList.TaskExecuting(this, new Result(this, Status, Percent, Message));
-
-            return output;
+            return rv;
         }
 
-        #region Data Importing and Exporting
+
         public void FromDataRow(AgentContext Context, DataRow Row)
         {
-            Filename = Row["Param1"].ToString();
-            Parameter = Row["Param2"].ToString();
-            WaitUntilComplete = Row["Param3"].ToBool();
+            ExeType = (ExecutableTypeEnum)dbx.ToInt16(Row["Param2"]);
+            FileName = Row["Param3"].ToString();
+            Parameters = Row["Param4"].ToString();
+            CanBeScheduled = Row["Param5"].ToBool();
+            WorkingFolder = Row["Param6"].ToString();
         }
 
         public void ToDataRow(AgentContext Context, DataRow Row)
         {
-            Row["Param1"] = Filename;
-            Row["Param2"] = Parameter;
-            // Stored as 1 or 0 so FromDataRow can read it back with ToBool.
-            Row["Param3"] = WaitUntilComplete.ToValue(1, 0);
+            Row["Param2"] = (int)ExeType;
+            Row["Param3"] = FileName;
+            Row["Param4"] = Parameters;
+            Row["Param5"] = CanBeScheduled;
+            Row["Param6"] = WorkingFolder;
         }
-        #endregion
     }
 }
