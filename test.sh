@@ -5,7 +5,7 @@ cd "$(dirname "$0")"
 export MONO_IOMAP=all DOTNET_CLI_TELEMETRY_OPTOUT=1 DOTNET_NOLOGO=1
 
 # Debian packages the build and the tests need.
-APT_PACKAGES="mono-complete xvfb xauth python3-aiosmtpd unixodbc libsqliteodbc libsqlite3-0 python3-pyftpdlib python3-openssl ssl-cert"
+APT_PACKAGES="mono-complete xvfb xauth python3-aiosmtpd unixodbc libsqliteodbc libsqlite3-0 python3-pyftpdlib python3-openssl ssl-cert faketime"
 missing=""
 for p in $APT_PACKAGES; do dpkg -s "$p" >/dev/null 2>&1 || missing="$missing $p"; done
 if [ -n "$missing" ]; then

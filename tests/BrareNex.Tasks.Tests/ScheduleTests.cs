@@ -1,4 +1,7 @@
 using System;
+using System.Diagnostics;
+using System.IO;
+using System.Linq;
 using Xunit;
 
 namespace BrareNex.Tasks.Tests
@@ -43,6 +46,38 @@ namespace BrareNex.Tasks.Tests
             Assert.False(Due(IntervalEnum.Minutes_05, today, now.AddMinutes(-4)));
             Assert.True(Due(IntervalEnum.Minutes_30, today, now.AddMinutes(-31)));
             Assert.False(Due(IntervalEnum.Minutes_30, today, now.AddMinutes(-29)));
+        }
+
+        /// <summary>DueForExecution of each schedule (its initializer) with the clock at the given time: a child Mono
+        /// (its C# shell) under Debian's faketime, one line a schedule.</summary>
+        static string[] DueAt(string clock, params string[] schedules)
+        {
+            string dir = AppDomain.CurrentDomain.BaseDirectory, script = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".cs");
+            File.WriteAllText(script, "using BrareNex.Tasks;\n"
+                + string.Concat(schedules.Select(s => $"Console.WriteLine(new Schedule {{ {s} }}.DueForExecution());\n")));
+            var psi = new ProcessStartInfo("faketime", $"\"{clock}\" csharp -r:\"{Path.Combine(dir, "BrareNex.Tasks.dll")}\" \"{script}\"")
+                { UseShellExecute = false, RedirectStandardOutput = true, RedirectStandardError = true };
+            psi.EnvironmentVariables["MONO_PATH"] = dir;
+            using (var p = Process.Start(psi))
+            {
+                string output = p.StandardOutput.ReadToEnd() + p.StandardError.ReadToEnd();
+                p.WaitForExit();
+                File.Delete(script);
+                return output.Trim().Split('\n');
+            }
+        }
+
+        [Fact]
+        public void StartDaysPastTheMonthsEndFallOnItsLastDay()
+        {
+            const string monthly31 = "Interval = IntervalEnum.Monthly, dtmStartOn = new DateTime(2024, 1, 31, 8, 0, 0), dtmLastExecuted = new DateTime(2027, 1, 31, 9, 0, 0)";
+            const string yearlyLeapDay = "Interval = IntervalEnum.Annually, dtmStartOn = new DateTime(2024, 2, 29, 8, 0, 0), dtmLastExecuted = new DateTime(2026, 2, 28, 9, 0, 0)";
+
+            // February 2027 has 28 days: both fall on the 28th, not before.
+            Assert.Equal(new[] { "False", "False" }, DueAt("2027-02-27 12:00:00", monthly31, yearlyLeapDay));
+            Assert.Equal(new[] { "True", "True" }, DueAt("2027-02-28 12:00:00", monthly31, yearlyLeapDay));
+            // A 30-day month, after the list ran on 31 March.
+            Assert.Equal(new[] { "True" }, DueAt("2027-04-30 12:00:00", monthly31.Replace("2027, 1, 31", "2027, 3, 31")));
         }
 
         [Fact]

@@ -30,11 +30,11 @@ namespace BrareNex.Tasks
 			}
 			else if (Interval == IntervalEnum.Monthly)
 			{
-				dt = new DateTime(now.Year, now.Month, dtmStartOn.Day, dtmStartOn.Hour, dtmStartOn.Minute, 0);
+				dt = new DateTime(now.Year, now.Month, Math.Min(dtmStartOn.Day, DateTime.DaysInMonth(now.Year, now.Month)), dtmStartOn.Hour, dtmStartOn.Minute, 0);
 			}
 			else if (Interval == IntervalEnum.Annually)
 			{
-				dt = new DateTime(now.Year, dtmStartOn.Month, dtmStartOn.Day, dtmStartOn.Hour, dtmStartOn.Minute, 0);
+				dt = new DateTime(now.Year, dtmStartOn.Month, Math.Min(dtmStartOn.Day, DateTime.DaysInMonth(now.Year, dtmStartOn.Month)), dtmStartOn.Hour, dtmStartOn.Minute, 0);
 			} else if (Interval >= IntervalEnum.Hourly_01 && Interval <= IntervalEnum.Hourly_06)
 			{
 				dt = le.AddHours(dbx.ToInt16(Interval.ToString().Replace("Hourly_", "")));
