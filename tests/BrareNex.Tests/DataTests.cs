@@ -53,6 +53,15 @@ namespace BrareNex.Tests
             r.AddField("Amount", SqlDbType.Decimal).AddValue((double?)1.5, null);
             Assert.Equal("Amount >= 1.5", r.Build().ToInlineSQL());
         }
+
+        [Fact]
+        public void A_trailing_and_or_is_dropped_in_any_case()
+        {
+            var w = new WhereClause("WHERE Status = 1 AND");
+            w.Append("Qty > 3");
+            Assert.Equal("Status = 1 AND Qty > 3", w.FilterString);
+            Assert.Equal("Status = 1", new WhereClause("where Status = 1 Or").FilterString);
+        }
     }
 
     public class RangeAndOperatorTests

@@ -35,9 +35,9 @@ namespace BrareNex.Common.Extensions
         /// <summary>The text with End appended, unless it already ends with it.</summary>
         public static string EndsWithAdd(this string Text, string End) => (Text ?? "").EndsWith(End) ? Text : Text + End;
 
-        /// <summary>The text without End at its end (when it is there).</summary>
+        /// <summary>The text without End at its end (when it is there, ignoring case).</summary>
         public static string EndsWithRemove(this string Text, string End) =>
-            Text != null && End.Length > 0 && Text.EndsWith(End) ? Text.Substring(0, Text.Length - End.Length) : Text;
+            Text != null && End.Length > 0 && Text.EndsWith(End, StringComparison.OrdinalIgnoreCase) ? Text.Substring(0, Text.Length - End.Length) : Text;
 
         /// <summary>The text cut to at most Length characters; 0 or less means no limit.</summary>
         public static string MaxLength(this string Text, int Length) =>
