@@ -13,8 +13,8 @@ using System.Data.OleDb;
 namespace BrareNex.DataServices.DataSources
 {
 	/// <summary>
-	/// Runs the DataSource text as a command against an OLE DB connection and returns every result
-	/// set.
+	/// Runs the DataSource text (a bare table name as SELECT * FROM it) as a command against an OLE DB
+	/// connection and returns every result set.
 	/// </summary>
 	public class OleDB : DataSourceBase
 	{
@@ -32,7 +32,7 @@ namespace BrareNex.DataServices.DataSources
 				cn = (OleDbConnection)CreateConnection(Source);
 				cn.Open();
 
-				OleDbCommand cmd = new OleDbCommand(Source.DataSource, cn);
+				OleDbCommand cmd = new OleDbCommand(Source.AsOleDB().SqlSelect, cn);
 				cmd.CommandTimeout = Timeout;
 				return DataExt.SQLReadDS(cmd);
 			}
