@@ -50,4 +50,11 @@ Public Class DataTests
         Assert.Equal("SELECT c.Name, SUM(o.Total) AS Total FROM Orders o LEFT OUTER JOIN Customers c ON o.CustomerID = c.ID OR o.Region = c.Region WHERE o.Total > @Min  GROUP BY c.Name  ORDER BY c.Name", Q.ToString())
         Assert.Equal("@Min", Q.ToCommand().Parameters(0).ParameterName)
     End Sub
+
+    <Fact>
+    Public Sub QueryBuilder_WritesHavingAfterGroupBy()
+        Dim Q As New QueryBuilder("Orders", "Region,SUM(Total) AS Total", "SUM(Total) > 5", "Region")
+        Q.HavingInsteadOfWhere = True
+        Assert.Equal("SELECT Region, SUM(Total) AS Total FROM Orders GROUP BY Region  HAVING SUM(Total) > 5  ORDER BY Region", Q.ToString())
+    End Sub
 End Class

@@ -116,11 +116,12 @@ Namespace DataHelpers
             For aa As Integer = 0 To FromSource.Count - 1
                 Q.Append(FromSource(aa).ToString)
             Next
-            If [Where].Trim <> "" Then Q.Append(" " & CommonMod_Types.ToString(HavingInsteadOfWhere, "HAVING ", "WHERE ") & [Where] & " ")
+            If [Where].Trim <> "" AndAlso Not HavingInsteadOfWhere Then Q.Append(" WHERE " & [Where] & " ")
             ' Runs on every ToString unless grouping is set to No. Group_By is cleared and rebuilt
             ' from Fields, so anything added straight to Group_By is lost.
             If AutoGenerateGrouping <> AutoGenerateGroupingEnum.No Then GenerateGroupings()
             If Group_By.Count > 0 Then Q.Append(" GROUP BY " & Group_By.ToString(", ") & " ")
+            If [Where].Trim <> "" AndAlso HavingInsteadOfWhere Then Q.Append(" HAVING " & [Where] & " ")
 
             If Order_By.Trim <> "" Then Q.Append(" ORDER BY " & Order_By)
             Return Q.ToString
