@@ -9,20 +9,8 @@ Public Class EmailTests
     <Fact>
     Public Sub TemplatedMail_ReachesTheSmtpServer()
         Dim Port As Integer
-        Dim L As New TcpListener(IPAddress.Loopback, 0)
-        L.Start() : Port = CType(L.LocalEndpoint, IPEndPoint).Port : L.Stop()
-
-        Dim Psi As New ProcessStartInfo("/usr/bin/python3", "-m aiosmtpd -n -l 127.0.0.1:" & Port) With {
-            .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
-        Psi.EnvironmentVariables("PYTHONUNBUFFERED") = "1"
         Dim Received As New Text.StringBuilder
-        Using Server As Process = Process.Start(Psi)
-            AddHandler Server.OutputDataReceived, Sub(s, e)
-                                                      SyncLock Received
-                                                          Received.AppendLine(e.Data)
-                                                      End SyncLock
-                                                  End Sub
-            Server.BeginOutputReadLine()
+        Using Server As Process = StartSmtpServer(Port, Received)
             Try
                 WaitFor(Function() CanConnect(Port))
 
@@ -52,6 +40,49 @@ Public Class EmailTests
             End Try
         End Using
     End Sub
+
+    <Fact>
+    Public Sub AsyncMail_SendsEveryBatch()
+        Dim Port As Integer
+        Dim Received As New Text.StringBuilder
+        Using Server As Process = StartSmtpServer(Port, Received)
+            Try
+                WaitFor(Function() CanConnect(Port))
+
+                Dim Account As New EmailAccount(1) With {.Host = "127.0.0.1", .Port = Port, .IsActive = True,
+                                                         .EmailAddress = "agent@example.test", .DisplayName = "Agent"}
+                Dim Handler As New EmailNotificationHandler(Nothing, Account) With {.SendAsyncMode = True, .TargetCountSplit = 1}
+                Dim Template As New NotificationTemplate With {.Subject = "Batch", .IsHtml = False, .Message = "Hello"}
+
+                Handler.Send(New TagList, {New EmailRecipient("a@example.test"), New EmailRecipient("b@example.test"),
+                                           New EmailRecipient("c@example.test")}, Template:=Template)
+
+                WaitFor(Function() Seen(Received, "To: a@example.test") AndAlso Seen(Received, "To: b@example.test") AndAlso
+                                   Seen(Received, "To: c@example.test"))
+            Finally
+                Server.Kill()
+                Server.WaitForExit(5000)
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary> Starts aiosmtpd on a free port of 127.0.0.1; what it prints goes into Received. </summary>
+    Private Shared Function StartSmtpServer(ByRef Port As Integer, Received As Text.StringBuilder) As Process
+        Dim L As New TcpListener(IPAddress.Loopback, 0)
+        L.Start() : Port = CType(L.LocalEndpoint, IPEndPoint).Port : L.Stop()
+
+        Dim Psi As New ProcessStartInfo("/usr/bin/python3", "-m aiosmtpd -n -l 127.0.0.1:" & Port) With {
+            .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
+        Psi.EnvironmentVariables("PYTHONUNBUFFERED") = "1"
+        Dim Server As Process = Process.Start(Psi)
+        AddHandler Server.OutputDataReceived, Sub(s, e)
+                                                  SyncLock Received
+                                                      Received.AppendLine(e.Data)
+                                                  End SyncLock
+                                              End Sub
+        Server.BeginOutputReadLine()
+        Return Server
+    End Function
 
     Private Shared Function Seen(Received As Text.StringBuilder, Text As String) As Boolean
         SyncLock Received

@@ -275,7 +275,9 @@ Namespace Web.Emails
 					For iRecip As Integer = 0 To Info.RecipientBatches(0).Count - 1
 						If Info.RecipientBatches(0)(iRecip).IsValidEmail Then Info.Message.To.Add(Info.RecipientBatches(0)(iRecip).ToAddress)
 					Next
-					SendAsync(Info, False)
+					' The client takes the next send only after this handler has returned, so the next
+					' batch starts a moment later on the thread pool.
+					Task.Delay(100).ContinueWith(Sub(t) SendAsync(Info, False))
 				Else
 					RemoveHandler MailClient.SendCompleted, AddressOf MailClient_SendAsyncCompleted
 					' The client is disposed once the last batch completes.
