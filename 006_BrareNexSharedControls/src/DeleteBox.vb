@@ -74,10 +74,10 @@ Public Class DeleteBox
 
     Private Sub DeleteBox_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
 
-        ' A user close is cancelled and the form only hidden as Cancel, so the instance stays
-        ' alive for the caller. An OK already given stands (Mono reports the close that ends the
-        ' dialog as a user close).
-        If e.CloseReason = CloseReason.UserClosing AndAlso Me.DialogResult <> DialogResult.OK Then
+        ' A user close that nothing has answered yet (the title bar) is cancelled and the form only
+        ' hidden as Cancel, so the instance stays alive for the caller. A result already given stands
+        ' (Mono reports the close that ends the dialog as a user close).
+        If e.CloseReason = CloseReason.UserClosing AndAlso Me.DialogResult = DialogResult.None Then
             e.Cancel = True
             Me.DialogResult = Windows.Forms.DialogResult.Cancel
             Me.Hide()

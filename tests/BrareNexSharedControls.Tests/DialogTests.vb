@@ -46,6 +46,36 @@ Public Class DialogTests
         D.Dispose()
     End Sub
 
+    <Fact>
+    Sub DialogsClosedByTheirOwnButtonsAnswerAndEnableTheirOwner()
+        Dim Owner = Host(New HtmlTextbox)
+        Dim D As New DeleteBox("People", New List(Of ComboItem) From {New ComboItem(10, "Ada")})
+        WithModal(Sub() D.ShowDialog(Owner), Sub(Dlg) Press(Dlg, "Cancel"))
+        Assert.Equal(DialogResult.Cancel, D.DialogResult)
+        Assert.True(Owner.Enabled)
+        D.Dispose()
+
+        Dim T = CType(Owner.Controls(0), HtmlTextbox)
+        T.Text = "<html><body>old</body></html>"
+        WithModal(Sub() T.ZoomEditor(),
+                  Sub(Dlg)
+                      Part(Of HtmlTextbox)(Dlg, "txtHtml").Text = "<html><body>new</body></html>"
+                      Press(Dlg, "Ok")
+                  End Sub)
+        Assert.Contains("new", T.InnerHtml)
+        Assert.True(Owner.Enabled)
+
+        Dim Link As String = Nothing
+        WithModal(Sub() Link = TextEditors.Html_Hyperlink.PromptForLink(),
+                  Sub(Dlg)
+                      Part(Of PRTextbox)(Dlg, "txtAddress").Text = "http://example.org"
+                      Press(Dlg, "Ok")
+                  End Sub)
+        Assert.Equal("<a href=""http://example.org"">http://example.org</a>", Link)
+        Assert.True(Owner.Enabled)
+        Owner.Close()
+    End Sub
+
     Private Shared Function Render(ByVal C As System.Web.UI.Control) As String
         Dim SW As New StringWriter
         C.RenderControl(New System.Web.UI.HtmlTextWriter(SW))

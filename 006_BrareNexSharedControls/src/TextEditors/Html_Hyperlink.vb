@@ -56,11 +56,12 @@ Public Class Html_Hyperlink
     End Sub
 
     ''' <summary>
-    ''' Closing from the title bar hides the form instead, so PromptForLink can still read Hyperlink
-    ''' after ShowDialog returns.
+    ''' Closing from the title bar (nothing answered yet) hides the form instead, so PromptForLink can
+    ''' still read Hyperlink after ShowDialog returns. Mono reports the close that ends the dialog
+    ''' after OK or Cancel as a user close too; that one stands.
     ''' </summary>
     Private Sub Html_Hyperlink_FormClosing(sender As System.Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        If e.CloseReason = CloseReason.UserClosing Then
+        If e.CloseReason = CloseReason.UserClosing AndAlso DialogResult = DialogResult.None Then
             e.Cancel = True
             btnCancel_Click(Nothing, Nothing)
         End If
