@@ -22,15 +22,18 @@ namespace BrareNex.Common.Helpers
         }
 
         /// <summary>
-        /// The window of this program behind the handle, drawn into a bitmap of its size; any other
-        /// handle gives the whole screen.
+        /// The window of this program behind the handle, copied from the screen at its place and size;
+        /// any other handle gives the whole screen.
         /// </summary>
         public static Image CaptureWindow(System.IntPtr handle)
         {
             Control c = Control.FromHandle(handle);
             if (c == null) return CaptureScreen();
             var ret = new Bitmap(System.Math.Max(1, c.Width), System.Math.Max(1, c.Height));
-            c.DrawToBitmap(ret, new Rectangle(Point.Empty, ret.Size));
+            using (Graphics g = Graphics.FromImage(ret))
+            {
+                g.CopyFromScreen(c.Parent == null ? c.Location : c.Parent.PointToScreen(c.Location), Point.Empty, ret.Size);
+            }
             return ret;
         }
     }
