@@ -55,7 +55,7 @@ namespace Syncfusion.Windows.Forms
                     if (c.Cancel) a.Cancel = true; else LastCloseType = PopupCloseType.Deactivated;
                 };
             }
-            Visible = true;
+            Location = Point.Empty; Visible = true;
             drop.Show(screenLocation);
         }
 
