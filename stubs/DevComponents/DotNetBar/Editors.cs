@@ -71,6 +71,9 @@ namespace DevComponents.Editors
             if (int.TryParse(digits, out var v)) Value = v;
             UpdateEditText();
         }
+
+        /// <summary>The typed number is taken on leaving the box too, not only on Enter.</summary>
+        protected override void OnLeave(EventArgs e) { ValidateEditText(); base.OnLeave(e); }
     }
 }
 
