@@ -189,7 +189,7 @@ namespace BrareNex.ServerAgent.Tests
                     var Sel = Agent.Get<Controls.SqlDatabaseSelector>(ed, "dbsSqlS_Target");
                     var Server = Agent.Get<ComboBox>(Sel, "cboServer");
                     Server.SelectedItem = "Local";
-                    Agent.Call(Sel, "cboDatabase_DropDown", null, EventArgs.Empty);
+                    Agent.Call(Sel, "cboServer_SelectionChangeCommitted", null, EventArgs.Empty);
                     var Databases = Agent.Get<ComboBox>(Sel, "cboDatabase");
                     Assert.Contains("Sales", Databases.Items.Cast<string>());
                     Databases.Text = "Sales";

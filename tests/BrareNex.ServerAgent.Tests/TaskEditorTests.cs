@@ -22,9 +22,11 @@ namespace BrareNex.ServerAgent.Tests
         public void EveryTaskTypeOpensInItsPageAndComesBackUnchanged()
         {
             using (var a = new Agent())
+            using (var Sql = new BrareNex.Tasks.Tests.SqlStandIn(a.Work))
             {
                 var Ctx = new AgentContext();
-                Ctx.DataConnections.Set("Local", new dbConnectionBase(DataSourceTypeEnum.SqlServer, "Data Source=127.0.0.1,1;User ID=sa;Password=x"));
+                // The SQL pages list the named server's databases when they open, so the server runs.
+                Ctx.DataConnections.Set("Local", new dbConnectionBase(DataSourceTypeEnum.SqlServer, Sql.ConnectionString("master")));
                 var Tasks = new IActionTask[]
                 {
                     new SqlBackup() { ConnectionName = "Local", DatabaseName = "Sales", TargetFilename = "/b/[yyyy].bak", QuickBackupFilename = "/b/q.bak", Method = BrareNex.ActionWidgets.SqlBackup.MethodEnum.ExecScript, Compress = true },

@@ -25,7 +25,6 @@ namespace BrareNex.ServerAgent.Controls
             Controls.Add(cboDatabase);
             Controls.Add(cboServer);
             cboServer.SelectionChangeCommitted += cboServer_SelectionChangeCommitted;
-            cboDatabase.DropDown += cboDatabase_DropDown;
         }
 
         public void Init(AgentContext Context)
@@ -41,6 +40,8 @@ namespace BrareNex.ServerAgent.Controls
             Custom = ConnectionName.IsEmpty() ? Connection : null;
             cboServer.SelectedItem = ConnectionName.IsEmpty() ? (Custom == null || Custom.IsEmpty ? null : CustomItem) : ConnectionName;
             cboDatabase.Enabled = Custom == null;
+            cboDatabase.Items.Clear();
+            ListDatabases();
             cboDatabase.Text = Custom == null ? DatabaseName : "";
         }
 
@@ -64,10 +65,11 @@ namespace BrareNex.ServerAgent.Controls
             }
             cboDatabase.Enabled = (cboServer.SelectedItem as string) != CustomItem;
             cboDatabase.Items.Clear();
+            ListDatabases();
         }
 
         /// <summary>Lists the databases of the picked named server.</summary>
-        private void cboDatabase_DropDown(object sender, EventArgs e)
+        private void ListDatabases()
         {
             if (cboDatabase.Items.Count > 0 || Context == null || !(cboServer.SelectedItem is string Name) || Name == CustomItem) return;
             try
