@@ -223,7 +223,6 @@ namespace SqlServerStandIn
         /// <summary>T-SQL → SQLite, only where the project's SQL (and the usual script lines) need it.</summary>
         private static readonly (Regex, string)[] Rules = new (string, string)[]
         {
-            (@"^\s*GO\s*$", ""),
             (@"\bSET\s+(NOCOUNT|ANSI_[A-Z_]+|QUOTED_IDENTIFIER|ARITHABORT|XACT_ABORT|CONCAT_NULL_YIELDS_NULL|NUMERIC_ROUNDABORT|IMPLICIT_TRANSACTIONS|NO_BROWSETABLE|FMTONLY)\s+(ON|OFF)\b\s*;?", ""),
             (@"\bSET\s+TRANSACTION\s+ISOLATION\s+LEVEL\s+(READ\s+(UN)?COMMITTED|REPEATABLE\s+READ|SNAPSHOT|SERIALIZABLE)\s*;?", ""),
             (@"(\[master\]|\bmaster)\s*\.\s*(\[?dbo\]?\s*)?\.?\s*(?=\[?sys)", ""),

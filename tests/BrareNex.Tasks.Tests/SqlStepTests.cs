@@ -49,6 +49,22 @@ namespace BrareNex.Tasks.Tests
         }
 
         [Fact]
+        public void TypedStatementsWithLineFeedsAreSplitAtGoAndByLine()
+        {
+            // The task editor's text box gives LF line ends under Mono; a GO that reached the server would fail.
+            Assert.Equal(TaskStatusEnum.Success, env.Run(Step(SplitOn.Whole, "CREATE TABLE Parts (Name varchar(20))")).Status);
+            const string typed = "INSERT INTO Parts VALUES ('sprocket')\nGO\nINSERT INTO Parts VALUES ('cog')";
+
+            var r = env.Run(Step(SplitOn.Go, typed));
+            Assert.True(TaskStatusEnum.Success == r.Status, r.Message);
+            Assert.Contains("Executing Script 2", File.ReadAllText(env.LogFile));
+            r = env.Run(Step(SplitOn.Lines, typed));
+            Assert.True(TaskStatusEnum.Success == r.Status, r.Message);
+            Assert.Equal(2L, Convert.ToInt64(sql.Scalar("Sales", "SELECT COUNT(*) FROM Parts WHERE Name = 'cog'")));
+            Assert.Equal(2L, Convert.ToInt64(sql.Scalar("Sales", "SELECT COUNT(*) FROM Parts WHERE Name = 'sprocket'")));
+        }
+
+        [Fact]
         public void LogWriterWritesItsLinesToASqlTable()
         {
             Assert.Equal(TaskStatusEnum.Success, env.Run(Step(SplitOn.Whole, "CREATE TABLE AgentLog (dtmLog datetime, Result varchar(20), Message varchar(200), DataRecord varchar(100))")).Status);

@@ -73,7 +73,7 @@ namespace BrareNex.ActionWidgets
                 }
 
                 // Blank lines are dropped here, so the split modes never see empty lines.
-                Split = Sql.Split(new string[] { "\r\n" }, StringSplitOptions.RemoveEmptyEntries);
+                Split = Sql.Split(new string[] { "\r\n", "\n" }, StringSplitOptions.RemoveEmptyEntries);
                 if (SplitOn == SplitOnEnum.Whole)
                 {
                     // In Whole mode the GO lines are removed, and the rest is sent as one batch.
