@@ -40,7 +40,6 @@ namespace BrareNex.ServerAgent.Controls
             Custom = ConnectionName.IsEmpty() ? Connection : null;
             cboServer.SelectedItem = ConnectionName.IsEmpty() ? (Custom == null || Custom.IsEmpty ? null : CustomItem) : ConnectionName;
             cboDatabase.Enabled = Custom == null;
-            cboDatabase.Items.Clear();
             ListDatabases();
             cboDatabase.Text = Custom == null ? DatabaseName : "";
         }
@@ -64,14 +63,14 @@ namespace BrareNex.ServerAgent.Controls
                 if (cn != null) Custom = cn;
             }
             cboDatabase.Enabled = (cboServer.SelectedItem as string) != CustomItem;
-            cboDatabase.Items.Clear();
             ListDatabases();
         }
 
-        /// <summary>Lists the databases of the picked named server.</summary>
+        /// <summary>Lists the databases of the picked named server (none for a custom connection).</summary>
         private void ListDatabases()
         {
-            if (cboDatabase.Items.Count > 0 || Context == null || !(cboServer.SelectedItem is string Name) || Name == CustomItem) return;
+            cboDatabase.Items.Clear();
+            if (Context == null || !(cboServer.SelectedItem is string Name) || Name == CustomItem) return;
             try
             {
                 using (var cn = new SqlConnection(Context.DataConnections.Get(Name).ConnectionString))
