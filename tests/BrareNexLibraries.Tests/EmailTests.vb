@@ -8,14 +8,8 @@ Public Class EmailTests
 
     <Fact>
     Public Sub TemplatedMail_ReachesTheSmtpServer()
-        Dim Port As Integer
-        Dim Received As New Text.StringBuilder
-        Using Server As Process = StartSmtpServer(Port, Received)
-            Try
-                WaitFor(Function() CanConnect(Port))
-
-                Dim Account As New EmailAccount(1) With {.Host = "127.0.0.1", .Port = Port, .IsActive = True,
-                                                         .EmailAddress = "agent@example.test", .DisplayName = "Agent"}
+        WithSmtpServer(
+            Sub(Account, Received)
                 Dim Handler As New EmailNotificationHandler(Nothing, Account) With {.RaiseExceptions = True}
                 Dim Tags As New TagList
                 Tags.TagsValues.Add(New DataFieldBase("Name", SqlDbType.VarChar, "Ann"))
@@ -34,23 +28,13 @@ Public Class EmailTests
                 Assert.Contains("Dear Ann, your task is due 2024-07-01. Ref none.", Mail)
                 Assert.Contains("ann@example.test", Mail)
                 Assert.DoesNotContain("not an address", Mail)
-            Finally
-                Server.Kill()
-                Server.WaitForExit(5000)
-            End Try
-        End Using
+            End Sub)
     End Sub
 
     <Fact>
     Public Sub AsyncMail_SendsEveryBatch()
-        Dim Port As Integer
-        Dim Received As New Text.StringBuilder
-        Using Server As Process = StartSmtpServer(Port, Received)
-            Try
-                WaitFor(Function() CanConnect(Port))
-
-                Dim Account As New EmailAccount(1) With {.Host = "127.0.0.1", .Port = Port, .IsActive = True,
-                                                         .EmailAddress = "agent@example.test", .DisplayName = "Agent"}
+        WithSmtpServer(
+            Sub(Account, Received)
                 Dim Handler As New EmailNotificationHandler(Nothing, Account) With {.SendAsyncMode = True, .TargetCountSplit = 1}
                 Dim Template As New NotificationTemplate With {.Subject = "Batch", .IsHtml = False, .Message = "Hello"}
 
@@ -59,6 +43,18 @@ Public Class EmailTests
 
                 WaitFor(Function() Seen(Received, "To: a@example.test") AndAlso Seen(Received, "To: b@example.test") AndAlso
                                    Seen(Received, "To: c@example.test"))
+            End Sub)
+    End Sub
+
+    ''' <summary> Runs Test with an account on an SMTP server started for it, and what that server printed; stops the server after. </summary>
+    Private Shared Sub WithSmtpServer(Test As Action(Of EmailAccount, Text.StringBuilder))
+        Dim Port As Integer
+        Dim Received As New Text.StringBuilder
+        Using Server As Process = StartSmtpServer(Port, Received)
+            Try
+                WaitFor(Function() CanConnect(Port))
+                Test(New EmailAccount(1) With {.Host = "127.0.0.1", .Port = Port, .IsActive = True,
+                                              .EmailAddress = "agent@example.test", .DisplayName = "Agent"}, Received)
             Finally
                 Server.Kill()
                 Server.WaitForExit(5000)
