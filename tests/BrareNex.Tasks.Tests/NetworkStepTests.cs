@@ -49,7 +49,7 @@ namespace BrareNex.Tasks.Tests
             env.Write("ftp/Backups/data.csv", "1,2,3");
             using (var ftp = new FtpServer(home, false))
             {
-                var plain = new DownloadFile { Source = Source.Ftp_Server, Url = ftp.Url, Username = "agent", Password = "secret", FtpFilename = ftp.Url + "/Backups/data.csv", TargetFilename = env.Path_("plain.csv") };
+                var plain = new DownloadFile { Source = Source.Ftp_Server, Url = ftp.Url, Username = "agent", Password = "secret", FtpFilename = "Backups/data.csv", TargetFilename = env.Path_("plain.csv") };
                 var r = env.Run(plain);
                 Assert.True(TaskStatusEnum.Success == r.Status, r.Message);
                 Assert.Equal("1,2,3", File.ReadAllText(env.Path_("plain.csv")));

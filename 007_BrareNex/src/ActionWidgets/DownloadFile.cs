@@ -63,11 +63,12 @@ namespace BrareNex.ActionWidgets
                 Progress(0, "Downloading File from " + Source + ":  " + Url, TaskStatusEnum.Starting);
 
                 WebClient wc = null;
-                // Only the FTPS case fills tags into the URL; the other sources use Url as stored.
+                // For FTP the server (tags filled) is the client's base; web sources use Url as stored.
                 if (Source == SourceEnum.Ftp_Server && EnableSsl) wc = NewFtpsWebClient(ProcessTags(Url), Username, Password);
                 else
                 {
                     wc = new WebClient();
+                    if (Source == SourceEnum.Ftp_Server) wc.BaseAddress = ProcessTags(Url).Trim().EndsWithAdd("/");
                     // An empty user name leaves the client without credentials, so web downloads
                     // stay anonymous.
                     if (Username != "") wc.Credentials = new NetworkCredential(Username.Normalize(), Password.Normalize());
@@ -75,8 +76,8 @@ namespace BrareNex.ActionWidgets
 
                 using (wc)
                 {
-                    // For FTP the remote file name is passed as the address, so it must resolve on
-                    // its own or against a base set on the client.
+                    // For FTP the remote file name resolves against the server set as the client's base;
+                    // a full ftp:// address is taken as it stands.
                     if(Source == SourceEnum.Ftp_Server) wc.DownloadFile(FtpFilename, strFilename);
                     else if (Source == SourceEnum.Web_Url) wc.DownloadFile(Url, strFilename);
                     else if(Source == SourceEnum.Web_Service) System.IO.File.WriteAllBytes(strFilename, wc.DownloadData(Url));
