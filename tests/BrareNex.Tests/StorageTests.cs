@@ -122,4 +122,16 @@ namespace BrareNex.Tests
             Assert.Equal("/Docs/List?page=2", new UrlLink("List", "Docs", new { page = 2 }).ToString());
         }
     }
+
+    public class EmailMessageTests
+    {
+        [Fact]
+        public void Attachments_keep_their_file_names()
+        {
+            var message = new BrareNex.Common.Web.Emails.EmailMessage { From = new BrareNex.Common.Web.Emails.Recipient("agent@localhost") };
+            message.Attachments.Add(new BrareNex.Libraries.File("report.csv", new byte[] { 1, 2, 3 }, IsCompressed: false));
+            var attachment = Assert.Single(message.ToMailMessage().Attachments);
+            Assert.Equal("report.csv", attachment.Name);
+        }
+    }
 }

@@ -82,9 +82,7 @@ namespace BrareNex.Common.Web.Emails
             }
             for (int i = 0; i < Attachments.Count; i++)
             {
-                // Each attachment is given a default ContentType and no name, so the receiver sees
-                // no original file name.
-                msg.Attachments.Add(new Attachment(new MemoryStream(this.Attachments[i].GetContent()), new System.Net.Mime.ContentType()));
+                msg.Attachments.Add(new Attachment(new MemoryStream(this.Attachments[i].GetContent()), this.Attachments[i].Filename));
             }
             return msg;
         }
