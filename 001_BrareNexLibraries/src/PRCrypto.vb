@@ -106,7 +106,7 @@ Public Class PRCrypto
             chr1 = StaticChars.IndexOf(CStr(R(POS1)))
             If chr1 < 0 Then chr1 = StaticChars.IndexOf(" ")
             'Generate New Pos
-            NewOS = CType(Int(Rnd(POS1) * (_BlockSize - 1)) + 1, Integer)
+            NewOS = CType(Int(Rnd(POS1) * Math.Min(_BlockSize - 1, (ActiveChars.Length - 1 - POS1) \ (POS1 + 1))) + 1, Integer)
             NewPos = POS1 * _BlockSize + NewOS
             Code(NewPos) = ActiveChars(chr1)
             Code(POS1 * _BlockSize) = ActiveChars(NewOS * (POS1 + 1) + POS1)

@@ -7,6 +7,11 @@ Public Class CryptoTests
         Assert.NotEqual("HELLO 42", Coded)
         Assert.Equal("HELLO 42", PRCrypto.Decrypt("Key1", Coded))
         Assert.Equal("HELLO 42", BrareNex.Libraries.Security.PRCrypto.Decrypt("Key1", BrareNex.Libraries.Security.PRCrypto.Encrypt("Key1", "HELLO 42")))
+        Dim Longest As String = "THE QUICK BROWN FOX JUMPS OVER THE LAZY DOG 7"
+        For i As Integer = 1 To 200
+            Assert.Equal(Longest, PRCrypto.Decrypt("Key1", PRCrypto.Encrypt("Key1", Longest)))
+            Assert.Equal(Longest, BrareNex.Libraries.Security.PRCrypto.Decrypt("Key1", BrareNex.Libraries.Security.PRCrypto.Encrypt("Key1", Longest)))
+        Next
     End Sub
 
     <Fact>

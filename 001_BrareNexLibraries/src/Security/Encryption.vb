@@ -95,7 +95,7 @@ Public Class PRCrypto
             End If
 
 
-            Dim intOffset As Integer = Int(Rnd(i) * (Me._BlockSize - 1)) + 1
+            Dim intOffset As Integer = Int(Rnd(i) * Math.Min(Me._BlockSize - 1, (strKey.Length - 1 - i) \ (i + 1))) + 1
             strEncrypted(i * Me._BlockSize + intOffset) = strKey(idx)
             strEncrypted(i * Me._BlockSize) = strKey(intOffset * (i + 1) + i)
         Next
