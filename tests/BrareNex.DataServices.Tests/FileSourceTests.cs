@@ -133,16 +133,18 @@ namespace BrareNex.DataServices.Tests
             var f = Tmp.Write("dump.sql",
                 "INSERT INTO Customers (Id, Name, dtmJoined) VALUES (1, 'O''Neil, Pat', '2024-01-02')\n" +
                 "INSERT INTO Customers (Id, Name, dtmJoined) VALUES\n(2, NULL, '2024-02-03')\n" +
+                "INSERT INTO Customers (Id, Name, dtmJoined)\nVALUES (3, 'Ann', '2024-03-01')\n" +
                 "INSERT INTO Orders (OrderNo, Amount) VALUES (10, 12.5)\n");
 
             var ds = new CT.SqlScript(f).GetDataSet();
 
             var c = ds.Tables["Customers"];
-            Assert.Equal(2, c.Rows.Count);
+            Assert.Equal(3, c.Rows.Count);
             Assert.Equal(typeof(int), c.Columns["Id"].DataType);
             Assert.Equal("O'Neil, Pat", c.Rows[0]["Name"]);
             Assert.Equal(DBNull.Value, c.Rows[1]["Name"]);
             Assert.Equal(new DateTime(2024, 2, 3), c.Rows[1]["dtmJoined"]);
+            Assert.Equal(new object[] { 3, "Ann", new DateTime(2024, 3, 1) }, c.Rows[2].ItemArray);
             Assert.Equal(12.5m, ds.Tables["Orders"].Rows[0]["Amount"]);
 
             var Only = new CT.SqlScript(f, "Orders").GetDataSet();

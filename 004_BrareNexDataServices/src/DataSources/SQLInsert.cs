@@ -62,9 +62,9 @@ namespace BrareNex.DataServices.DataSources
 			int pos = 0;
 			while (pos <= Lines.Length - 1)
 			{
-				// A line ending in ")" is taken as a whole statement; any other line is joined
-				// with the lines after it up to the next INSERT INTO.
-				if (Lines[pos].Trim().EndsWith(")"))
+				// A line ending in ")" that holds VALUES is taken as a whole statement; any other
+				// line is joined with the lines after it up to the next INSERT INTO.
+				if (Lines[pos].Trim().EndsWith(")") && Lines[pos].ToLower().Contains("values"))
 				{
 					lstLines.Add(Lines[pos]);
 					pos++;
