@@ -17,12 +17,17 @@ namespace BrareNex.Common.Caching
         }
 
         /// <summary>
-        /// DataTable.Add throws if a table already belongs to another DataSet.
+        /// Each table is added as a copy, since a table may belong to only one DataSet.
         /// </summary>
         public DataSet ToDataSet()
         {
             var ds = new DataSet("Lookups");
-            for (var I = 0; I < Count; I++) ds.Tables.Add(this[I].LookupData);
+            for (var I = 0; I < Count; I++)
+            {
+                var tbl = this[I].LookupData.Copy();
+                if (ds.Tables.Contains(tbl.TableName)) tbl.TableName = string.Empty;
+                ds.Tables.Add(tbl);
+            }
             return ds;
         }
 
