@@ -200,7 +200,7 @@ namespace BrareNex.Common
             C1ZStreamReader ctx = null;
             try
             {
-                ms = new FileStream(FromFilename, FileMode.Open);
+                ms = new FileStream(FromFilename, FileMode.Open, FileAccess.Read, FileShare.Read);
                 ctx = new C1ZStreamReader(ms);
                 return (T)f.Deserialize(ctx);
             }
