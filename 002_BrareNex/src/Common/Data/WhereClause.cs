@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Text;
+using System.Text.RegularExpressions;
 using System.Data;
 using System.Data.SqlClient;
 using System.Runtime.Serialization;
@@ -162,6 +163,7 @@ namespace BrareNex.Common.Data
             if (Mode == ModeEnum.Complex)
             {
                 _Builder = From.Builder;
+                if (From.sb != null) FilterString = From.FilterString;
             }
             else
             {
@@ -176,6 +178,7 @@ namespace BrareNex.Common.Data
         }
         public WhereClause(WhereClauseBuilder From, ModeEnum Mode = ModeEnum.Complex)
         {
+            sb = new System.Text.StringBuilder();
             Options = From.Options;
             if (Mode == ModeEnum.Complex)
             {
@@ -241,7 +244,7 @@ namespace BrareNex.Common.Data
             else
             {
                 _Builder = new WhereClauseBuilder();
-                sb = null;
+                sb = new System.Text.StringBuilder();
                 Append(With);
             }
         }
@@ -258,7 +261,7 @@ namespace BrareNex.Common.Data
                 {
                     string val = sb.ToString();
                     if (!PrefixWith.IsEmpty() && !cmd.CommandText.Trim().ToLower().EndsWith(PrefixWith.ToLower().Trim())) cmd.CommandText += " " + PrefixWith + " ";
-                    cmd.CommandText += val;
+                    cmd.CommandText += PrefixWith?.Trim().ToUpper() == "WHERE" ? val : "(" + val + ")";
                 }
                 cmd.Parameters.AddRange(Parameters.Select(item => item.GetParameter(true)).ToArray());
             }
@@ -308,7 +311,7 @@ namespace BrareNex.Common.Data
                     else val = Parameters[cn].Value.ToString();
                     string fname = Parameters[cn].FieldName;
                     if (!fname.StartsWith("@")) fname = "@" + fname;
-                    sql.Replace(fname, val);
+                    sql = new StringBuilder(Regex.Replace(sql.ToString(), Regex.Escape(fname) + @"(?![\w@$#])", m => val));
                 };
                 return sql.ToString();
             }
@@ -392,7 +395,7 @@ namespace BrareNex.Common.Data
             StringBuilder sb = new StringBuilder("SELECT " + fldList + " FROM " + dt.ToString(GetFrom));
             if(QueryHint != QueryHintEnum.none) sb.Append(" WITH (" + QueryHint.ToString() + ")");
             string Where = f.ToInlineSQL().OnReplaceWith("-1", dt.DefaultFilter);
-            if (!dt.RequiredFilter.IsEmpty() && !Where.IsEmpty()) sb.Append(" WHERE (" + dt.RequiredFilter + ") AND " + Where);
+            if (!dt.RequiredFilter.IsEmpty() && !Where.IsEmpty()) sb.Append(" WHERE (" + dt.RequiredFilter + ") AND (" + Where + ")");
             else if (!dt.RequiredFilter.IsEmpty()) sb.Append(" WHERE (" + dt.RequiredFilter + ")");
             else if (!Where.IsEmpty()) sb.Append(" WHERE " + Where);
             string OrderBy = SortOrder != "-1" ? SortOrder : dt.DefaultSort;
