@@ -3,6 +3,7 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Data;
 using System.Diagnostics.CodeAnalysis;
+using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Reflection.Emit;
@@ -55,7 +56,7 @@ namespace BrareNex.Common.Data
 			{
 				if (this.DataType.IsString() || this.DataType.IsDateTime())
 					return this;
-				List<string> pp = Values.Where(item => item.Operator == CompareOperatorEnum.Equals && !item.Value.IsNull()).Select(item => item.Value.ToString()).ToList();
+				List<string> pp = Values.Where(item => item.Operator == CompareOperatorEnum.Equals && !item.Value.IsNull()).Select(item => Convert.ToString(item.Value, CultureInfo.InvariantCulture)).ToList();
 				if (pp.Count == 0)
 					return this;
 				List<FieldValue> np = new List<FieldValue>() { new FieldValue(Op: CompareOperatorEnum.In, value: String.Join(",", pp)) };
@@ -272,7 +273,7 @@ namespace BrareNex.Common.Data
 					}
 					else if (op == CompareOperatorEnum.Greater_Than)
 						val = dt.Time(0, 0, 0);
-					else if (op == CompareOperatorEnum.Less_Than)
+					else if (op == CompareOperatorEnum.Less_Than || op == CompareOperatorEnum.Less_Equal)
 						val = dt.Time(23, 59, 59);
 					else if (op == CompareOperatorEnum.Between)
 					{
