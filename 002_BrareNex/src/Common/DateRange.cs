@@ -337,9 +337,9 @@ namespace BrareNex.Common
 				ExcludedHash.Add(ExcludedDates[i].ToString("yyyy-MM-dd"));
 
 			DateTime TestDate = Range.From.Value;
-			// Counts calendar days inclusively, then subtracts excluded days. Example: Friday
-			// 09:00 to Monday 09:00 with weekends off gives 4 days minus 2, so 2 days.
-			int DaysCount = Diff.Days + 1;
+			// Counts whole elapsed days, then subtracts excluded days. Example: Friday
+			// 09:00 to Monday 09:00 with weekends off gives 3 days minus 2, so 1 day.
+			int DaysCount = Diff.Days;
 			while (TestDate <= Range.To.Value)
 			{
 				int RemoveCount = 0;
