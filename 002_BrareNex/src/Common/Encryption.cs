@@ -21,7 +21,7 @@ namespace BrareNex.Common
             cp.Mode = Cipher;
             cp.Padding = Padding;
             cp.Key = HashSha1(Key, cp.KeySize / 8, Encode);
-            if (!IV.IsEmpty()) cp.IV = HashSha1(IV, cp.BlockSize / 8, Encode);
+            cp.IV = HashSha1(IV.IsEmpty() ? DefaultIV : IV, cp.BlockSize / 8, Encode);
             return cp;
         }
         
