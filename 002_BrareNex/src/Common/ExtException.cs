@@ -86,7 +86,10 @@ namespace BrareNex.Common
         /// <param name="ex">The ex.</param>
         public ExtException(ExtException ex)
             : this(ex, ex.ErrType, ex.DataObj)
-        { }
+        {
+            WarningMessage = ex.WarningMessage;
+            ExtraInfo = ex.ExtraInfo;
+        }
 
         /// <summary>
         /// Initializes a new instance of the <see cref="ExtException"/> class using a standard exception and a warning message
