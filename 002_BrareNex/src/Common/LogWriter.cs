@@ -95,11 +95,11 @@ namespace BrareNex.Common
                                                       .Replace("[SqlFld_Message]", SqlFld_Message)
                                                       .Replace("[SqlFld_DataRecord]", SqlFld_DataRecord);
 
-                        LogCmd.Parameters.Add("@Result", SqlDbType.VarChar).Value = Result;
+                        LogCmd.Parameters.Add("@Result", SqlDbType.VarChar).Value = (object)Result ?? DBNull.Value;
                         LogCmd.Parameters.Add("@Message", SqlDbType.VarChar).Value = Msg;
                         if (SqlInsert.Contains("[SqlFld_DataRecord]"))
                         {
-                            LogCmd.Parameters.Add("@Data", SqlDbType.VarChar).Value = DataRecord;
+                            LogCmd.Parameters.Add("@Data", SqlDbType.VarChar).Value = (object)DataRecord ?? DBNull.Value;
                         }
                         Con.Open();
                         LogCmd.ExecuteNonQuery();
