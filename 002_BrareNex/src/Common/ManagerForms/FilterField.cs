@@ -150,7 +150,7 @@ namespace BrareNex.Common.ManagerForms
       }
 
       //Bit fields :
-      if (DataType == SqlDbType.Bit && ret.Count == InternalCheckedValues.Count) {
+      if (DataType == SqlDbType.Bit && Values.Count == 0) {
         ret.Add(new FilterValue(1, "Yes"));
         ret.Add(new FilterValue(0, "No"));
       }
