@@ -145,11 +145,11 @@ namespace BrareNex.Common.ManagerForms
             {
                 // Contains on "ab" shows "*ab*". Equals shows "= \"ab\"", and
                 // Equals_with_Wildcards shows "= ab" unquoted.
-                if (Operator == FilterOperatorEnum.Starts_With) return ID.ToString() + Wildcard;
-                else if (Operator == FilterOperatorEnum.Ends_With) return Wildcard + ID.ToString();
-                else if (Operator == FilterOperatorEnum.Contains) return Wildcard + ID.ToString() + Wildcard;
-                else if (Operator == FilterOperatorEnum.Equals_with_Wildcards) return "= " + ID.ToString();
-                else return "= \"" + ID.ToString() + "\"";
+                if (Operator == FilterOperatorEnum.Starts_With) return ID?.ToString() + Wildcard;
+                else if (Operator == FilterOperatorEnum.Ends_With) return Wildcard + ID?.ToString();
+                else if (Operator == FilterOperatorEnum.Contains) return Wildcard + ID?.ToString() + Wildcard;
+                else if (Operator == FilterOperatorEnum.Equals_with_Wildcards) return "= " + ID?.ToString();
+                else return "= \"" + ID?.ToString() + "\"";
             }
 
             public override void BuildFilter(WhereClauseBuilder.Field AppendTo)
@@ -165,7 +165,7 @@ namespace BrareNex.Common.ManagerForms
 
             private string GetSqlValue()
             {
-                string rtn = ID.ToString();
+                string rtn = ID?.ToString() ?? "";
 
                 if (rtn.IsEmpty()) return "";
 
