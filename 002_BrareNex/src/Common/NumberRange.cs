@@ -1,6 +1,7 @@
 using System;
 using System.Data;
 using System.Data.SqlClient;
+using System.Runtime.Serialization;
 
 using BrareNex.Common;
 using BrareNex.Common.Extensions;
@@ -18,10 +19,10 @@ namespace BrareNex.Common
 		public NumberRange(DataRow Row, string fldFrom, string fldTo)  { this.Set(Row, fldFrom, fldTo); }
 		
 		/// <summary>
-		/// Both bound fields are NonSerialized, so a serialized range comes back with both bounds
-		/// null.
+		/// Both bound fields are serialized as optional fields, so data saved without them still
+		/// loads, with both bounds null.
 		/// </summary>
-		[NonSerialized]
+		[OptionalField]
 		private TNumeric? _From = default(TNumeric?);
 		public TNumeric? From
 		{
@@ -29,7 +30,7 @@ namespace BrareNex.Common
 			set { _From = value; }
 		}
 		
-		[NonSerialized]
+		[OptionalField]
 		private TNumeric? _To = default(TNumeric?);
 		public TNumeric? To
 		{
