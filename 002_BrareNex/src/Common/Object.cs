@@ -40,7 +40,7 @@ namespace BrareNex.Common
 	}
 
 	/// <summary>
-	/// Each generic level adds one value. Get returns the new value when Nr equals Count and passes
+	/// Each generic level adds one value. Get returns the new value for its own index and passes
 	/// every other index to the base, so index n maps to Value n. The Object&lt;T1&gt; base is
 	/// declared outside this file.
 	/// </summary>
@@ -57,7 +57,7 @@ namespace BrareNex.Common
 		
 		public override object Get(int Nr)
 		{
-			if      (Nr == Count) return this.Value2;
+			if      (Nr == 2) return this.Value2;
 			else 
 				return base.Get(Nr);
 		}
@@ -102,7 +102,7 @@ namespace BrareNex.Common
 		
 		public override object Get(int Nr)
 		{
-			if      (Nr == Count) return this.Value3;
+			if      (Nr == 3) return this.Value3;
 			else 
 				return base.Get(Nr);
 		}
@@ -136,7 +136,7 @@ namespace BrareNex.Common
 		
 		public override object Get(int Nr)
 		{
-			if      (Nr == Count) return this.Value4;
+			if      (Nr == 4) return this.Value4;
 			else 
 				return base.Get(Nr);
 		}
