@@ -118,7 +118,7 @@ namespace BrareNex.Common
                         }
                         while (i < pattern.Length && pattern[i] != ']')
                         {
-                            Brackets.Add(pattern[i]);
+                            Brackets.Add(char.ToUpper(pattern[i]));
                             i++;
                         }
                         i++;
@@ -147,7 +147,10 @@ namespace BrareNex.Common
                     if ((nb && contains) || (b && !contains))
                     {
                         if (wcpos >= 0)
+                        {
                             i = wcpos;
+                            j--;
+                        }
                         else
                         {
                             match = false;
@@ -156,14 +159,17 @@ namespace BrareNex.Common
                     }
                     nb = b = false;
                 }
-                else if (char.ToUpper(s) == char.ToUpper(p))
+                else if (!eos && char.ToUpper(s) == char.ToUpper(p))
                 {
                     i++;
                 }
                 else
                 {
                     if (wcpos >= 0)
+                    {
                         i = wcpos;
+                        j--;
+                    }
                     else
                     {
                         match = false;
