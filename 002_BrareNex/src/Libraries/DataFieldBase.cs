@@ -306,7 +306,7 @@ namespace BrareNex.Libraries
         public static DataTable ToFilteredTable(this DataTable Source, string CustomFilter, string SortOrder = "")
         {
             var dv = new DataView(Source);
-            dv.RowFilter = CustomFilter;
+            if (CustomFilter?.Trim() != "*") dv.RowFilter = CustomFilter;
             if (!SortOrder.IsEmpty()) dv.Sort = SortOrder;
             // ToTable builds a new table from the filtered view. Source is not changed.
             return dv.ToTable(Source.TableName);
