@@ -66,7 +66,8 @@ namespace BrareNex.Libraries.ServerObjects
             {
                 // Only date and string keys get quoted and embedded quotes doubled; numeric values
                 // are inserted as given.
-                if ((fldPK.DataType.IsDateTime() || fldPK.DataType.IsString()) && !ParamName.EndsWith("'") && !ParamName.StartsWith("'"))
+                if ((fldPK.DataType.IsDateTime() || fldPK.DataType.IsString()) &&
+                    !(ParamName.Length >= 2 && ParamName.StartsWith("'") && ParamName.EndsWith("'") && !ParamName.Substring(1, ParamName.Length - 2).Replace("''", "").Contains("'")))
                 {
                     // Fix quoting problems...
                     ParamName = "'" + ParamName.Replace("'", "''") + "'";
