@@ -260,6 +260,8 @@ namespace BrareNex.Libraries.ServerObjects
             if (DescFieldName == "-1")
                 if (FieldName.ToUpper().EndsWith("ID"))
                     DescFieldName = FieldName.Substring(0, FieldName.Length - 2);
+                else
+                    DescFieldName = "";
 
             FilterTypeEnum? ftFilter = null;
             if (DescFilter)
