@@ -290,7 +290,7 @@ namespace DorteRix.Controls.Bars
                     edgeLength = Bounds.Width + Bounds.Height;
                 }
             }
-            return 8.0f / edgeLength;
+            return edgeLength <= 16 ? 0.5f : 8.0f / edgeLength;
         }
 
         /// <summary>
