@@ -422,15 +422,15 @@ namespace DorteRix.Controls.Bars
 				break;
 
 			case CollapsingGroupPanelImageLayout.ExtendAbove:
-				// This branch and ExtendBelow measure from the current Height, while the other
-				// branches use ExpandedHeight, so the result differs while the panel is collapsed.
-				topOfImage = pPanel.Height - pPanel.Padding.Bottom - footerTrailingSpace
+				// This branch and ExtendBelow measure from ExpandedHeight, like the other
+				// branches, so the result does not depend on the collapsed state.
+				topOfImage = pPanel.ExpandedHeight - pPanel.Padding.Bottom - footerTrailingSpace
 					- pPanel.BorderWidth - pPanel.FooterBorderWidth - pBorderMargin
 					- imageHeight;
 				break;
 
 			case CollapsingGroupPanelImageLayout.ExtendBelow:
-				topOfImage = pPanel.Height - pPanel.Padding.Bottom - footerTrailingSpace
+				topOfImage = pPanel.ExpandedHeight - pPanel.Padding.Bottom - footerTrailingSpace
 					- pPanel.BorderWidth - footerHeight + pPanel.FooterBorderWidth
 					+ pBorderMargin;
 				break;
