@@ -75,10 +75,10 @@ namespace DorteRix.Controls.Bars
             // The image keeps its original size and stays anchored to whichever horizontal edge it
             // was nearer to; a tie anchors it to the right. E.g. left 300, right 20, width 80, new
             // Right 500 gives left = 500 - 20 - 80 = 400.
-            int left = pDistanceFromLeft >= pDistanceFromRight ? displayArea.Right - pDistanceFromRight - width : pDistanceFromLeft;
+            int left = pDistanceFromLeft >= pDistanceFromRight ? displayArea.Right - pDistanceFromRight - width : displayArea.Left + pDistanceFromLeft;
             // The same rule applies vertically: the nearer edge wins, and a tie anchors to the
             // bottom.
-            top = pDistanceFromTop >= pDistanceFromBottom ? displayArea.Bottom - pDistanceFromBottom - height : pDistanceFromTop;
+            top = pDistanceFromTop >= pDistanceFromBottom ? displayArea.Bottom - pDistanceFromBottom - height : displayArea.Top + pDistanceFromTop;
 
             return new System.Drawing.Rectangle(left, top, width, height);
         }
@@ -176,11 +176,10 @@ namespace DorteRix.Controls.Bars
                 pRelativeWidth = (float)imageBounds.Width / (float)displayArea.Width;
                 pRelativeHeight = (float)imageBounds.Height / (float)displayArea.Height;
                 pAspectRatio = (float)imageBounds.Width / (float)imageBounds.Height;
-                // Top and Left are stored as raw coordinates, not offsets from displayArea.Left or
-                // Top. CalculateNewBounds reuses them directly, so they only act as distances when
-                // the display area starts at the origin.
-                pDistanceFromTop = imageBounds.Top;
-                pDistanceFromLeft = imageBounds.Left;
+                // Top and Left are stored as offsets from displayArea.Top and Left, so they act as
+                // distances wherever the display area starts.
+                pDistanceFromTop = imageBounds.Top - displayArea.Top;
+                pDistanceFromLeft = imageBounds.Left - displayArea.Left;
                 pDistanceFromRight = displayArea.Right - imageBounds.Right;
                 pDistanceFromBottom = displayArea.Bottom - imageBounds.Bottom;
                 pInitialised = true;
