@@ -32,10 +32,10 @@ namespace BrareNex.DataServices.Attributes
         public override object GetValue(object PropertyValue)
         {
             // With AllowNull, both a null property and one whose text equals NullValue are saved
-            // as DBNull. Any other value is saved as text cut to MaxLength.
+            // as DBNull. Any other value is saved as text cut to MaxLength, a null as NullValue.
             if (AllowNull && (PropertyValue.IsNull() || PropertyValue.ToString() == NullValue))
                 return DBNull.Value;
-            return PropertyValue.ToString().MaxLength(MaxLength);
+            return (PropertyValue.IsNull() ? (NullValue ?? "") : PropertyValue.ToString()).MaxLength(MaxLength);
         }
 
         /// <summary>
