@@ -127,8 +127,9 @@ namespace BrareNex.Libraries
         {
             // A weakly typed object hands off to its strong form. A strong type that does not
             // override this gets null, and so do the data calls above.
-            if (!IsStrongTyped)
-                return ToStrongType().GetProvider();
+            dbConnectionBase strong = ToStrongType();
+            if (!IsStrongTyped && !ReferenceEquals(strong, this))
+                return strong.GetProvider();
             else
                 return null;
         }
@@ -229,8 +230,9 @@ namespace BrareNex.Libraries
         public override string ToString()
         {
             // Forward to the strong form, so the label uses that type's ConnectionTypeText.
-            if (!IsStrongTyped)
-                return ToStrongType().ToString();
+            dbConnectionBase strongForm = ToStrongType();
+            if (!IsStrongTyped && !ReferenceEquals(strongForm, this))
+                return strongForm.ToString();
 
             string con = ConnectionString;
             // For file-based types, only the file name is shown, and only when the file exists.
