@@ -61,7 +61,7 @@ namespace BrareNex.DataServices.DataSources
 				// one value per column.
 				List<object> Values = Helper.ToObjectList(ProcessLine(strLine, cn, FieldNames.Count), ReturnBlanksAsNulls);
 
-				// ProcessLine returns an empty list for short or blank lines, so those lines add
+				// ProcessLine returns an empty list for blank lines, so those lines add
 				// no row.
 				if (Values.Count > 0)
 					dataReturn.Rows.Add(Values.ToArray());
@@ -148,9 +148,9 @@ namespace BrareNex.DataServices.DataSources
 		/// </summary>
 		private List<string> ProcessLine(string strLine, ConnectionTypes.Csv cn, int ColumnCount = -1, bool SkipBlankLines = true)
 		{
-			// Lines of five characters or fewer after trimming are treated as empty and yield no
+			// Lines with no characters after trimming are treated as empty and yield no
 			// fields.
-			if (strLine.Trim().Length <= 5)
+			if (strLine.Trim().Length == 0)
 				return new List<string>();
 
 			string[] Ch = cn.Delimiters;
@@ -163,7 +163,7 @@ namespace BrareNex.DataServices.DataSources
 			if (lstItems.Count <= 1) return lstItems;							//Sanity Check:  No entries except a null.  Exit
 
 			// A line made only of separators, e.g. ",,,," giving five items, counts as blank.
-			if (SkipBlankLines && strLine.Length <= lstItems.Count * Ch[1].Length)
+			if (SkipBlankLines && strLine.Length <= (lstItems.Count - 1) * Ch[1].Length)
 			{
 				lstItems.Clear();
 				return lstItems;
