@@ -201,10 +201,11 @@ namespace BrareNex.DataServices.Extensions
     {
       StringBuilder sb = new StringBuilder();
       if (!DeclareParameters) sb.Append(cmd.CommandText);
+      var byNameLength = cmd.Parameters.Cast<SqlParameter>().OrderByDescending(p => p.ParameterName.Length).ToList();
       for (int i = 0; i < cmd.Parameters.Count; i++)
       {
         if (!DeclareParameters)
-          sb.Replace(cmd.Parameters[i].ParameterName, cmd.Parameters[i].ToSqlString());
+          sb.Replace(byNameLength[i].ParameterName, byNameLength[i].ToSqlString());
         else
         { 
           sb.Append("DECLARE " + cmd.Parameters[i].ParameterName + " " + cmd.Parameters[i].SqlDbType.ToString());
