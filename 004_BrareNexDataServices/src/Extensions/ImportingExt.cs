@@ -33,7 +33,7 @@ namespace BrareNex.DataServices.Extensions
             MemoryStream ms = null;
             try
             {
-                ms = new MemoryStream(Encoding.ASCII.GetBytes(XmlContent));
+                ms = new MemoryStream(Encoding.UTF8.GetBytes(XmlContent));
                 Source.ReadXml(ms, ReadMode);
             }
             catch (Exception ex) { throw ex; }
@@ -52,7 +52,7 @@ namespace BrareNex.DataServices.Extensions
             MemoryStream ms = null;
             try
             {
-                ms = new MemoryStream(Encoding.ASCII.GetBytes(XmlContent));
+                ms = new MemoryStream(Encoding.UTF8.GetBytes(XmlContent));
                 Source.ReadXml(ms);
             }
             catch (Exception) { throw; }
