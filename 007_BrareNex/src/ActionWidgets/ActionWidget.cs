@@ -99,7 +99,9 @@ namespace BrareNex.ActionWidgets
             {
                 IsRunning = true;
                 if (!ProgressHandled) Progress(1, "", TaskStatusEnum.Starting);
-                Result R = ExecuteTask();
+                Result R;
+                try { R = ExecuteTask(); }
+                catch (Exception ex) { R = new Result(this, TaskStatusEnum.Failed_Error, 0, ex.Message); }
 
                 if (R.Status == TaskStatusEnum.Success)
                 {
@@ -169,7 +171,7 @@ namespace BrareNex.ActionWidgets
                     string strFolder = Path.GetDirectoryName(strPath);
                     string strFile = Path.GetFileName(strPath);
 
-                    string[] strFiles = Directory.GetFiles(strFolder, strFile, SearchSubFolders.ToValue(SearchOption.AllDirectories, SearchOption.TopDirectoryOnly));
+                    string[] strFiles = Directory.Exists(strFolder) ? Directory.GetFiles(strFolder, strFile, SearchSubFolders.ToValue(SearchOption.AllDirectories, SearchOption.TopDirectoryOnly)) : new string[0];
 
                     if (strFiles.Length > 0) lstPaths.AddRange(strFiles);
                 }
