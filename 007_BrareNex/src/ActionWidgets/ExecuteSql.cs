@@ -140,7 +140,14 @@ namespace BrareNex.ActionWidgets
                 // null.
                 if (tran != null)
                 {
-                    tran.Rollback();
+                    try
+                    {
+                        tran.Rollback();
+                    }
+                    catch (Exception)
+                    {
+                        // The server may have rolled back already; the original error is reported below.
+                    }
                 }
 
                 tran = null;
