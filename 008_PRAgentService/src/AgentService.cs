@@ -28,7 +28,7 @@ namespace PRAgentService
 
             FileChecker = new FileSystemWatcher(Context.WorkFolder, "*.*");
             FileChecker.IncludeSubdirectories = false;
-            FileChecker.NotifyFilter = NotifyFilters.LastWrite;
+            FileChecker.NotifyFilter = NotifyFilters.LastWrite | NotifyFilters.FileName;
             FileChecker.Changed += FileChecker_Changed;
             FileChecker.Created += FileChecker_Changed;
             FileChecker.Deleted += FileChecker_Changed;
