@@ -261,7 +261,7 @@ Public Class Compression
     Dim bf As BinaryFormatter
 
     Try
-      fs = New FileStream(FN, FileMode.Open)
+      fs = New FileStream(FN, FileMode.Open, FileAccess.Read, FileShare.Read)
       source = New C1ZStreamReader(fs)
       bf = New BinaryFormatter()
       Return bf.Deserialize(source)
