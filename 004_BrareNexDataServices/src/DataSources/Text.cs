@@ -90,7 +90,7 @@ namespace BrareNex.DataServices.DataSources
         }
         private List<string> ProcessLine(string strLine, FixedText cn, List<int> Fields, int RecordLength)
         {
-            if (strLine.Trim().Length <= 5 || Fields.Count == 0) return new List<string>();
+            if (strLine.Trim().Length == 0 || Fields.Count == 0) return new List<string>();
             else if (strLine.Length < RecordLength && strLine.Length / (decimal)RecordLength * 100 < 90) return new List<string>();
 
             var result = new List<string>();
