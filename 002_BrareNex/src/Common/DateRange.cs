@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Data;
 using System.Data.Common;
+using System.Runtime.Serialization;
 
 using BrareNex.Common;
 using BrareNex.Common.Extensions;
@@ -17,9 +18,10 @@ namespace BrareNex.Common
 	public class DateRange : IComparable<DateTime>, IEquatable<DateTime>, IEquatable<DateRange>
 	{
 		/// <summary>
-		/// The bounds are NonSerialized, so they are lost on serialization.
+		/// The bounds are serialized as optional fields, so data saved without them still loads,
+		/// with both bounds null.
 		/// </summary>
-		[NonSerialized]
+		[OptionalField]
 		private DateTime? _From = default(DateTime?);
 		public DateTime? From
 		{
@@ -27,7 +29,7 @@ namespace BrareNex.Common
 			set { _From = value; }
 		}
 		
-		[NonSerialized]
+		[OptionalField]
 		private DateTime? _To = default(DateTime?);
 		public DateTime? To
 		{
