@@ -28,6 +28,11 @@ namespace BrareNex.DataServices.Tests
             Assert.Equal(new[] { "Id", "Name", "City", "Age" }, dt.Columns.Cast<DataColumn>().Select(c => c.ColumnName));
             Assert.Equal(2, dt.Rows.Count);
             Assert.Equal("Rome", dt.Rows[1]["City"]);
+
+            // Short rows are data too: one of five characters, and one with a single filled field.
+            var Short = new CT.Csv(Tmp.Write("short.csv", "A;B;C\n1;2;3\n4;;\n"), Delims).GetDataTable();
+            Assert.Equal(new object[] { "1", "2", "3" }, Short.Rows[0].ItemArray);
+            Assert.Equal(new object[] { "4", "", "" }, Short.Rows[1].ItemArray);
         }
 
         [Fact]

@@ -34,12 +34,25 @@ namespace BrareNex.Tests
         }
 
         [Fact]
+        public void A_required_filter_stays_apart_from_a_filter_with_OR()
+        {
+            var dt = new BrareNex.Libraries.ServerObjects.DatabaseTable { TableName = "People", RequiredFilter = "Owner = 7" };
+            var req = new WhereClause("Status = 1 OR Status = 2").ToDataListRequest();
+            Assert.Equal("SELECT * FROM People WHERE (Owner = 7) AND (Status = 1 OR Status = 2)", req.ToInlineSQL(dt));
+            Assert.Equal("SELECT * FROM People WHERE (Owner = 7) AND (Status = 1 OR Status = 2)", req.ToSqlCommand(dt, null).CommandText);
+        }
+
+        [Fact]
         public void Builder_survives_a_dataset_round_trip_and_inlines_quoted_values()
         {
             var b = new WhereClauseBuilder();
             b.FromDataSet(Sample().ToDataSet());
             b.AddField("Code", SqlDbType.VarChar).AddValue("O'Neil", FilterOperatorEnum.Equals);
             Assert.Equal("Status IN (1, 2) AND Name LIKE 'Jo%' AND (Age > 5 OR Age IS NULL) AND Code = 'O''Neil'", b.Build().ToInlineSQL());
+
+            var many = new WhereClauseBuilder();
+            many.AddField("Status", SqlDbType.Int).AddValues(Enumerable.Range(1, 11).ToArray());
+            Assert.Equal("Status IN (1, 2, 3, 4, 5, 6, 7, 8, 9, 10, 11)", many.Build().ToInlineSQL());
         }
 
         [Fact]
@@ -48,6 +61,10 @@ namespace BrareNex.Tests
             var b = new WhereClauseBuilder();
             b.AddField("dtm", SqlDbType.DateTime).AddValue(new WhereClauseBuilder.FieldValue(new DateTime(2024, 1, 5, 10, 0, 0)));
             Assert.Equal("(dtm >= '2024-01-05 00:00:00') AND (dtm <= '2024-01-05 23:59:59')", b.Build().ToInlineSQL());
+
+            var until = new WhereClauseBuilder();
+            until.AddField("dtm", SqlDbType.DateTime).AddValue(null, new DateTime(2024, 1, 5));
+            Assert.Equal("dtm <= '2024-01-05 23:59:59'", until.Build().ToInlineSQL());
 
             var r = new WhereClauseBuilder();
             r.AddField("Amount", SqlDbType.Decimal).AddValue((double?)1.5, null);
@@ -103,6 +120,10 @@ namespace BrareNex.Tests
             Assert.True(Operator.Like("Hello", "h%l_o"));
             Assert.True(Operator.Like("abc", "[^x]bc"));
             Assert.False(Operator.Like("abc", "[x-z]bc"));
+            Assert.False(Operator.Like("abb", "ab"));
+            Assert.True(Operator.Like("Eve", "[aeiou]v[aeiou]"));
+            Assert.True(Operator.Like("aab", "%ab"));
+            Assert.True(Operator.Like("aab", "%a[bc]"));
             Assert.True(Operator.CompareNumeric(5m, ">", 5m));
             Assert.True(Operator.CompareNumeric((decimal?)null, "=", 0m));
             Assert.False(Operator.CompareNumeric(4.0, "~", 4.0));

@@ -16,6 +16,8 @@ namespace BrareNex.Tests
             Assert.NotEqual("s3cret pässword", cipher);
             Assert.Equal("s3cret pässword", cipher.FromTripleDes("agent-key", "", "IV_SALT!"));
             Assert.Equal("default iv", "default iv".ToTripleDes("k").FromTripleDes("k"));
+            // An instance made without an IV decrypts what it encrypted.
+            Assert.Equal("no iv given here", new Encryption(new Encryption("no iv given here", "k", "").ToTripleDes(), "k", "").FromTripleDes());
         }
 
         [Fact]
