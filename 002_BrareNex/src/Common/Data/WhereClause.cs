@@ -178,11 +178,11 @@ namespace BrareNex.Common.Data
         }
         public WhereClause(WhereClauseBuilder From, ModeEnum Mode = ModeEnum.Complex)
         {
-            sb = new System.Text.StringBuilder();
             Options = From.Options;
             if (Mode == ModeEnum.Complex)
             {
                 _Builder = From;
+                sb = new System.Text.StringBuilder();
             }
             else
             {
