@@ -330,13 +330,13 @@ Public Module CommonMod_Data
             ' ******** Very Important if you question marks that are both a RowStart and a Delimiter
             If strDelimiters(0) <> "" Then
                 ' The first field loses RowStart's length in characters whatever they are. A first
-                ' field shorter than RowStart throws.
-                lstReturn(0) = lstReturn(0).Substring(strDelimiters(0).Length)
+                ' field shorter than RowStart is left as it is.
+                If lstReturn(0).Length >= strDelimiters(0).Length Then lstReturn(0) = lstReturn(0).Substring(strDelimiters(0).Length)
             End If
             If strDelimiters(2) <> "" Then
                 Dim intIdx As Integer = lstReturn.Count - 1
                 ' The last field loses RowEnd's length in the same way.
-                lstReturn(intIdx) = lstReturn(intIdx).Substring(0, lstReturn(intIdx).Length - strDelimiters(2).Length)
+                If lstReturn(intIdx).Length >= strDelimiters(2).Length Then lstReturn(intIdx) = lstReturn(intIdx).Substring(0, lstReturn(intIdx).Length - strDelimiters(2).Length)
             End If
 
             ' ************ Only use MaxCols columns even if the text file is corrupt
@@ -471,13 +471,14 @@ Public Module CommonMod_Data
             If IO.File.Exists(Filename) = True Then
                 xlBook = ExcelApp.Excel.Workbooks.Open(Filename, xlsVersion)
             Else
-                ' Only a new workbook is created with SheetName, so an existing file must already
-                ' contain that sheet.
+                ' Only a new workbook is created with SheetName. An existing file gets the sheet
+                ' added when it is missing.
                 xlBook = ExcelApp.Excel.Workbooks.Create(New String() {SheetName})
                 newFile = True
             End If
 
             Dim xlSheet As IWorksheet = xlBook.Worksheets(SheetName)
+            If xlSheet Is Nothing Then xlSheet = xlBook.Worksheets.Create(SheetName)
 
             ' ####### Copy the datatable to Excel. "True" copies the heading
             xlSheet.ImportDataTable(Source, True, 1, 1)
@@ -528,9 +529,9 @@ Public Module CommonMod_Data
         End If
 
         For intIdx As Integer = 0 To OrgRange.Columns.Count - 1
-            ' Index 0 of the used range is read as the heading row and later indexes as data.
+            ' The first row of the used range is read as the heading row and later rows as data.
             ' Every column is typed as string.
-            Dim strHeading As String = OrgRange(0, intIdx).Text.Trim
+            Dim strHeading As String = OrgRange(OrgRange.Row, OrgRange.Column + intIdx).Text.Trim
             If strHeading = "" Then
                 If Not RemoveBlankColumns Then
                     strHeading = "xlColumn_" & intIdx.ToString.Trim
@@ -556,7 +557,7 @@ Public Module CommonMod_Data
                     ' This counter advances only for kept columns, so values land in the matching
                     ' table column.
                     intColIdx2 += 1
-                    newRow(intColIdx2) = OrgRange(intRowIdx, intColIdx).Value
+                    newRow(intColIdx2) = OrgRange(OrgRange.Row + intRowIdx, OrgRange.Column + intColIdx).Value
                 End If
             Next
             dTable.Rows.Add(newRow)
@@ -591,9 +592,8 @@ Public Module CommonMod_Data
         Dim objStream As IO.MemoryStream = New IO.MemoryStream()
         Try
             Source.WriteXml(objStream)
-            ' ASCII decoding turns any byte above 127 into "?", so only ASCII content comes
-            ' through unchanged.
-            Return System.Text.ASCIIEncoding.ASCII.GetString(objStream.ToArray)
+            ' The XML is written as UTF-8, so it is decoded as UTF-8.
+            Return System.Text.Encoding.UTF8.GetString(objStream.ToArray)
         Catch ex As Exception
             Throw ex
 

@@ -148,6 +148,9 @@ namespace Syncfusion.XlsIO
             }
         }
 
+        /// <summary>Adds a sheet of that name after the others.</summary>
+        public IWorksheet Create(string Name) => Wrap(_pkg.Workbook.Worksheets.Add(Name));
+
         private Worksheet Wrap(ExcelWorksheet ws)
         {
             if (!_wrapped.TryGetValue(ws, out var w)) _wrapped[ws] = w = new Worksheet(ws);

@@ -15,8 +15,8 @@ namespace Syncfusion.XlsIO
         int Column { get; }
         int LastRow { get; }
         int LastColumn { get; }
-        /// <summary>A cell of the range by its 0-based offset from the range's first cell.</summary>
-        IRange this[int RowOffset, int ColumnOffset] { get; }
+        /// <summary>A cell of the range's sheet by its 1-based row and column.</summary>
+        IRange this[int Row, int Column] { get; }
         IList<IRange> Rows { get; }
         IList<IRange> Columns { get; }
         string Formula { get; set; }
@@ -89,7 +89,7 @@ namespace Syncfusion.XlsIO.Implementation
         internal ExcelRange Cells => Ws.Sheet.Cells[Row, Column, LastRow, LastColumn];
         private ExcelRange First => Ws.Sheet.Cells[Row, Column];
 
-        public IRange this[int RowOffset, int ColumnOffset] => new RangeImpl(Ws, Row + RowOffset, Column + ColumnOffset, Row + RowOffset, Column + ColumnOffset);
+        public IRange this[int Row, int Column] => new RangeImpl(Ws, Row, Column, Row, Column);
 
         public IList<IRange> Rows
         {
