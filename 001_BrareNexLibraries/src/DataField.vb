@@ -57,6 +57,7 @@ Imports BrareNex.Common.Extensions
         Me.New()
         MyBase.FieldName = mFieldName
         MyBase.DataType = mDataType
+        If DataType.IsIn(SqlDbType.Date, SqlDbType.DateTime, SqlDbType.SmallDateTime, SqlDbType.DateTime2) Then MyBase.Value = DBNull.Value
     End Sub
     Public Sub New(mFieldName As String, mDataType As SqlDbType, mText As String, Optional mAllowNull As Boolean = False, Optional mUpdatable As FieldUpdatableEnum = FieldUpdatableEnum.FullyEditable)
         Me.New(mFieldName, mDataType)
