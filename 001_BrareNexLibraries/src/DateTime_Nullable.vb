@@ -125,7 +125,7 @@ Public Structure DateTime_Nullable
     ''' null.
     ''' </summary>
     Public Sub SetValue(ByVal DateString As String, Optional ByVal CustomFormat As String = "yyyy-MM-dd", Optional ByVal MaxTwoDigitYear As Integer = -10)
-        If DateString.Trim = "" Then
+        If DateString Is Nothing OrElse DateString.Trim = "" Then
             Me.IsNull = True
         Else
             Dim retDate As DateTime_Nullable = GetDateFromString(DateString, CustomFormat, MaxTwoDigitYear)
@@ -507,7 +507,7 @@ Public Structure DateTime_Nullable
 
     ''' <summary>
     ''' Relative words depend on whole calendar days between today and the date's midnight: -1
-    ''' tomorrow, 0 today, 1 yesterday, other values below 7 the English weekday name of the
+    ''' tomorrow, 0 today, 1 yesterday, other positive values below 7 the English weekday name of the
     ''' DayOfWeek enum. The time is appended only to relative words; other dates use CustomFormat
     ''' alone.
     ''' </summary>
@@ -522,7 +522,7 @@ Public Structure DateTime_Nullable
             strRel = "Today"
         ElseIf Today.Subtract(dt).Days = 1 Then
             strRel = "Yesterday"
-        ElseIf Today.Subtract(dt).Days < 7 Then
+        ElseIf Today.Subtract(dt).Days > 0 AndAlso Today.Subtract(dt).Days < 7 Then
             strRel = value.DayOfWeek.ToString
         End If
 
