@@ -35,6 +35,7 @@ Public Class ErrorLogger
             CurrentSize += s.Length
             IO.File.AppendAllText(Filename, s)
         Catch ex As Exception
+            If Not SuppressErrorBoxes Then MsgBox(ex.Message, MsgBoxStyle.Critical, "Error writing log")
 
         End Try
     End Sub
