@@ -63,6 +63,7 @@ Public Class File
         If Value AndAlso Not IsCompressed Then
             XCont = Compression.Compress(Content, Compression.GetRecommendedLevel(Filename))
             _IsCompressed = True
+            CompressedSize = XCont.Length
         ElseIf Not Value AndAlso IsCompressed Then
             XCont = CType(Compression.Extract(Content), Byte())
             _IsCompressed = False
