@@ -92,7 +92,7 @@ Public Class PRCrypto
         If _MaxLength = 0 Then
             Code = JunkChars(ActiveChars, Value.Length * _BlockSize)
         Else
-            Code = JunkChars(ActiveChars, _MaxLength * _BlockSize)
+            Code = JunkChars(ActiveChars, Math.Max(_MaxLength, Value.Length) * _BlockSize)
         End If
 
         Dim R As String = StrReverse(Value)
