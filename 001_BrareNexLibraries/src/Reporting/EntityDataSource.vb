@@ -121,7 +121,11 @@ Namespace Reporting
             ' empty DataSource gives -1 here, so the loop is skipped and an empty report is
             ' returned.
             If RpxReportObj.ReportStyle = RpxReportStyleEnum.OneRecordPerReport Then
-                NrOfIterations = Me.DataSource.Count - 1
+                If Me.DataSource IsNot Nothing Then
+                    NrOfIterations = Me.DataSource.Count - 1
+                ElseIf Me.DataSource_Table IsNot Nothing Then
+                    NrOfIterations = Me.DataSource_Table.Rows.Count - 1
+                End If
             End If
 
             For I As Integer = 0 To NrOfIterations
