@@ -65,7 +65,7 @@ Namespace Reporting
 
 				End If
 				If TempTableName <> "" Then TempTables.Add(TempTableName)
-				strReturn = String.Format("({1} IN (SELECT {1} FROM {0}))", TempTableName, ParentKeyField)
+				strReturn = String.Format("({1} IN (SELECT {2} FROM {0}))", TempTableName, ParentKeyField, CustomPrimaryKeyField)
 			End If
 			Return strReturn
 		End Function
