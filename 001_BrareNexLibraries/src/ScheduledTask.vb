@@ -34,8 +34,8 @@ Public Class ScheduledTask
             Return _RunAt
         End Get
         Set(ByVal value As String)
-            ' Only the length and the colon are checked, so "99:99" is accepted here.
-            If value.Length <> 5 OrElse value(2) <> ":" Then
+            ' The length, the colon and the hour and minute limits are checked here.
+            If value.Length <> 5 OrElse value(2) <> ":" OrElse Val(Left(value, 2)) > 23 OrElse Val(Right(value, 2)) > 59 Then
                 Throw New InvalidCastException("Invalid time format. (Use HH:mm)")
             Else
                 _RunAt = value
@@ -128,7 +128,7 @@ Public Class ScheduledTask
         DTM = Now
         sNewString = s.Replace("@yyyy", DTM.ToString("yyyy")).Replace("@yy", DTM.ToString("yy"))
         sNewString = sNewString.Replace("@MMMM", DTM.ToString("MMMM")).Replace("@MMM", DTM.ToString("MMM")).Replace("@MM", DTM.ToString("MM"))
-        sNewString = sNewString.Replace("@dddd", DTM.ToString("dddd")).Replace("@ddd", DTM.ToString("ddd")).Replace("@dd", DTM.ToString("dd")).Replace("@d", DTM.ToString("d"))
+        sNewString = sNewString.Replace("@dddd", DTM.ToString("dddd")).Replace("@ddd", DTM.ToString("ddd")).Replace("@dd", DTM.ToString("dd")).Replace("@d", DTM.ToString("%d"))
         sNewString = sNewString.Replace("@HH", DTM.ToString("HH")).Replace("@hh", DTM.ToString("hh"))
         sNewString = sNewString.Replace("@mm", DTM.ToString("mm"))
         sNewString = sNewString.Replace("@ss", DTM.ToString("ss"))
@@ -136,7 +136,7 @@ Public Class ScheduledTask
 
         sNewString = sNewString.Replace("[yyyy]", DTM.ToString("yyyy")).Replace("[yy]", DTM.ToString("yy"))
         sNewString = sNewString.Replace("[MMMM]", DTM.ToString("MMMM")).Replace("[MMM]", DTM.ToString("MMM")).Replace("[MM]", DTM.ToString("MM"))
-        sNewString = sNewString.Replace("[dddd]", DTM.ToString("dddd")).Replace("[ddd]", DTM.ToString("ddd")).Replace("[dd]", DTM.ToString("dd")).Replace("[d]", DTM.ToString("d"))
+        sNewString = sNewString.Replace("[dddd]", DTM.ToString("dddd")).Replace("[ddd]", DTM.ToString("ddd")).Replace("[dd]", DTM.ToString("dd")).Replace("[d]", DTM.ToString("%d"))
         sNewString = sNewString.Replace("[HH]", DTM.ToString("HH")).Replace("[hh]", DTM.ToString("hh"))
         sNewString = sNewString.Replace("[mm]", DTM.ToString("mm"))
         sNewString = sNewString.Replace("[ss]", DTM.ToString("ss"))
@@ -163,8 +163,8 @@ Public Class ScheduledTask
             End Select
             Return _DayOfMonth.ToString.Trim & dayth & " of Every Month @ " & _RunAt
         ElseIf _ExecuteWhen = ScheduleIntervalEnum.Custom Then
-            ' The year 1900 only lets the MM-dd text parse into a date for formatting.
-            Dim d As Date = CDate("1900-" & _dtmCustom)
+            ' The leap year 2000 only lets the MM-dd text parse into a date for formatting.
+            Dim d As Date = CDate("2000-" & _dtmCustom)
             Dim sNewDate As String = Format(d, "dd") & " " & Format(d, "MMMM") & " @ " & _RunAt
             Return sNewDate
         ElseIf _ExecuteWhen >= 30 Then
