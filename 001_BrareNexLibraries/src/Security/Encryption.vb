@@ -79,7 +79,7 @@ Public Class PRCrypto
         Dim strKey As String = Me.GenerateChars(Key)
         Dim strChars As String = String.Join("", Me.GenerateChars(True))
         Dim strEncrypted As List(Of String) = Nothing
-        If Me._MaxLength = 0 Then
+        If Me._MaxLength = 0 OrElse Value.Length > Me._MaxLength Then
             strEncrypted = Me.JunkChars(strKey, Value.Length * Me._BlockSize)
         Else
             strEncrypted = Me.JunkChars(strKey, Me._MaxLength * Me._BlockSize)
@@ -221,7 +221,7 @@ Public Class Encryption
 #End Region
 
 
-    Public Shared Function EncryptRijndael_ToBytes(ByVal plaintext As String, Optional ByVal Key As String = "password", Optional ByVal InitVector As String = "-0000") As Byte()
+    Public Shared Function EncryptRijndael_ToBytes(ByVal plaintext As String, Optional ByVal Key As String = "password", Optional ByVal InitVector As String = "") As Byte()
         ' Convert the plaintext string to a byte array. 
         Dim plaintextBytes() As Byte = System.Text.Encoding.Unicode.GetBytes(plaintext)
 
