@@ -125,7 +125,7 @@ Namespace ServerObjects
                 ' @ID);SELECT @ID".
                 If IsNew AndAlso PK.Updatable = DataField.FieldUpdatableEnum.ReadOnly Then
                     'Primary key generated in database
-                    sSELECT = ";SELECT @@IDENTITY"
+                    sSELECT = ";SELECT SCOPE_IDENTITY()"
                 Else
                     sSELECT = ";SELECT @" & PK.FieldName.Replace("@", "")
                 End If
