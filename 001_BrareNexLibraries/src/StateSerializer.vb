@@ -63,7 +63,7 @@ Imports BrareNex.Common.Extensions
     ''' <returns>Returns the value, or DefaultValue if not found/blank</returns>
     Public Function GetValue(FieldName As String, Optional DefaultValue As String = "") As Object
         Dim myIdx As Integer = Me.IndexOf(FieldName)
-        If myIdx < 0 Then Return DefaultValue
+        If myIdx < 0 OrElse Me(myIdx).Value = "" Then Return DefaultValue
         Return Me(myIdx).Value
     End Function
 
@@ -79,6 +79,7 @@ Imports BrareNex.Common.Extensions
 
 #Region "Static Methods"
     Public Overloads Shared Function CreateFromString(strState As String, Optional AutoDetectRecordSep As Boolean = True) As StateSerializer
+        If Not AutoDetectRecordSep Then Return StateSerializer.CreateFromString(strState, vbCrLf)
         Dim ArrSeps() As String = New String() {vbCrLf, vbTab, "|"}
         For i = 0 To ArrSeps.Count - 1
             If strState.Contains(ArrSeps(i)) Then Return StateSerializer.CreateFromString(strState, ArrSeps(i))
@@ -145,7 +146,7 @@ Imports BrareNex.Common.Extensions
 #End Region
 
         Public Overrides Function ToString() As String Implements IIndexableObject(Of String).ToString
-            Return "[" & Me.FieldName & "]=" & Me.Value
+            Return "[" & Me.FieldName & "]=" & Me.Value.Replace(vbCrLf, "<br />")
         End Function
         Public Shared Function FromString(FullString As String) As StateSerializer.StateObjectValue
             If Not FullString.StartsWith("[") OrElse Not FullString.Contains("]=") Then
