@@ -1,5 +1,6 @@
 Imports BrareNex.Common
 Imports BrareNex.Common.Extensions
+Imports System.Text.RegularExpressions
 Namespace TransportObjects
 
     ''' <summary>
@@ -95,16 +96,16 @@ Namespace TransportObjects
                     ' Dates are written as 'yyyy-MM-dd HH:mm:ss' with no fractional seconds.
                     strValue = "'" & Format(Parameters(I).Value, "yyyy-MM-dd HH:mm:ss") & "'"
                 Else
-                    ' Other types use ToString unquoted.
-                    strValue = Parameters(I).Value.ToString
+                    ' Other types are written unquoted with invariant culture formatting.
+                    strValue = Convert.ToString(Parameters(I).Value, System.Globalization.CultureInfo.InvariantCulture)
                 End If
                 Dim strParam = Parameters(I).FieldName
                 ' Field names stored with or without the leading "@" both match "@Name" in the
                 ' filter.
                 If Not strParam.StartsWith("@") Then strParam = "@" & strParam
-                ' Plain case-sensitive text replacement of every occurrence, so "@Id" also matches
-                ' the start of "@IdList".
-                strReturn = strReturn.Replace(strParam, strValue)
+                ' Case-sensitive replacement of every occurrence not followed by another name
+                ' character, so "@Id" does not match the start of "@IdList".
+                strReturn = Regex.Replace(strReturn, Regex.Escape(strParam) & "(?![\w@#$])", Function(m As Match) strValue)
             Next
             Return strReturn
         End Function
@@ -309,8 +310,8 @@ Namespace TransportObjects
 
         ''' <summary>
         ''' Parses ToString output with a case-insensitive prefix. Blank or unrecognised text stays
-        ''' null. Val reads the leading number, so "ID=12abc" gives 12. An ID outside Integer range
-        ''' throws OverflowException from CInt. Code keeps its case and drops only the first five
+        ''' null. Val reads the leading number, so "ID=12abc" gives 12. An ID outside Long range
+        ''' throws OverflowException from CLng. Code keeps its case and drops only the first five
         ''' characters after trimming.
         ''' </summary>
         Public Shared Function FromString(ByVal str As String) As ReferencedItem
@@ -320,7 +321,7 @@ Namespace TransportObjects
             ElseIf str.ToLower.Trim.StartsWith("index=") Then
                 ret.Index = CInt(Val(str.ToLower.Replace("index=", "")))
             ElseIf str.ToLower().Trim().StartsWith("id=") Then
-                ret.ID = CInt(Val(str.ToLower().Replace("id=", "")))
+                ret.ID = CLng(Val(str.ToLower().Replace("id=", "")))
             ElseIf str.ToLower.Trim().StartsWith("code=") Then
                 ret.Code = str.Trim.Substring(5)
             End If
@@ -343,7 +344,7 @@ Namespace TransportObjects
             If Me.IsNull <> other.IsNull Then Return False
             If Me.ID >= 0 AndAlso Me.ID = other.ID Then Return True
             If Me.Index >= 0 AndAlso Me.Index = other.Index Then Return True
-            If Me.Code.Trim <> "" AndAlso Me.Code.Trim = other.Code.Trim Then Return True
+            If If(Me.Code, "").Trim <> "" AndAlso If(Me.Code, "").Trim = If(other.Code, "").Trim Then Return True
             If Me.IsNull = other.IsNull AndAlso Me.IsNull Then Return True
             Return False
         End Function
