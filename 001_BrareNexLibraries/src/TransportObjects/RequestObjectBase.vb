@@ -19,9 +19,10 @@ Namespace TransportObjects
 
     Function Compare(x As LookupRequestBase, y As LookupRequestBase) As Integer _
         Implements IComparer(Of LookupRequestBase).Compare
-        If ((x.TableNo <> y.TableNo) OrElse (x.CustomTableName.ToLower.Trim <> y.CustomTableName.ToLower.Trim)) Then Return -1
-        If (x.CustomFilter.Trim.ToLower <> y.CustomFilter.Trim.ToLower) Then Return 1
-        If (x.GetFrom <> y.GetFrom) Then Return 3
+        If (x.TableNo <> y.TableNo) Then Return x.TableNo.CompareTo(y.TableNo)
+        If (x.CustomTableName.ToLower.Trim <> y.CustomTableName.ToLower.Trim) Then Return String.CompareOrdinal(x.CustomTableName.ToLower.Trim, y.CustomTableName.ToLower.Trim)
+        If (x.CustomFilter.Trim.ToLower <> y.CustomFilter.Trim.ToLower) Then Return String.CompareOrdinal(x.CustomFilter.Trim.ToLower, y.CustomFilter.Trim.ToLower)
+        If (x.GetFrom <> y.GetFrom) Then Return x.GetFrom.CompareTo(y.GetFrom)
         Return 0
     End Function
     Public Function CompareTo(other As LookupRequestBase) As Integer _
@@ -64,7 +65,7 @@ Namespace TransportObjects
 #End Region
 
     Public Function GenerateSelectSQL(Optional TableInfo As ServerObjects.DatabaseTable = Nothing) As String
-        Dim sSQL As String = "SELECT {0} FROM "
+        Dim sSQL As String = " FROM "
         Dim HasReqFilter As Boolean = False
 
         If (CustomTableName.Trim <> "") Then
@@ -110,7 +111,7 @@ Namespace TransportObjects
             End If
         End If
 
-        sSQL = String.Format(sSQL, Fields)
+        sSQL = "SELECT " & Fields & sSQL
         Return sSQL
     End Function
 
