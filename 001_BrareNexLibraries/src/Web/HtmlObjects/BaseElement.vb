@@ -577,6 +577,7 @@ Namespace Web.HtmlObjects
         mNew.Attributes.Add("placeholder", mWatermarkText)
       End If
 
+      If strID.Trim <> "" Then mNew.ID = strID
       If CompactMode Then mNew.AppendLineAfter = False
       Return mNew
     End Function
@@ -641,6 +642,7 @@ Namespace Web.HtmlObjects
     Public Function AddControl_FileUpload(ByVal Name As String, Optional strID As String = "", Optional ByVal mCssClass As String = "", Optional ByVal mStyle As String = "") As Input
 
       Dim mInput As Input = AddInput(InputTypeEnum.file, Name, "", mCssClass, mStyle)
+      If strID.Trim <> "" Then mInput.ID = strID
       If CompactMode Then mInput.AppendLineAfter = False
       Return mInput
     End Function
