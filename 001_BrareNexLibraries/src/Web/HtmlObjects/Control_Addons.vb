@@ -224,7 +224,7 @@ Namespace Web.HtmlObjects
             If Res.Header.StyleBlock.Count > 0 Then StyleBlock.AddRange(Res.Header.StyleBlock)
             ' Only header children whose tag is "script" are taken over as scripts. Other header
             ' children, such as title or meta, are not carried into the result set.
-            Dim LstScripts = (From Item In Res.Header.Children Where Item.Tag = "script").Select(Function(Item) CType(Item, Script)).ToList
+            Dim LstScripts = (From Item In Res.Header.Children Where Item.Tag = "script").Select(Function(Item) If(TypeOf Item Is Script, CType(Item, Script), New Script(Item.Content, "", False, "text/javascript"))).ToList
             If LstScripts.Count > 0 Then Scripts.AddRange(LstScripts)
             If Res.Header.DocumentReady_Script.Count > 0 Then DocumentReady_Script.AddRange(Res.Header.DocumentReady_Script)
 
@@ -236,7 +236,7 @@ Namespace Web.HtmlObjects
             ' The document-ready lines here are joined with "; ", while HtmlResult.Render uses
             ' CRLF and HeaderSection uses a space. Output differs depending on which path renders
             ' them.
-            If (RenderScripts AndAlso Scripts.Count > 0) OrElse DocumentReady_Script.Count > 0 Then
+            If RenderScripts AndAlso (Scripts.Count > 0 OrElse DocumentReady_Script.Count > 0) Then
                 sb.Append("<script type=""text/javascript"">")
 
                 For i As Integer = 0 To Scripts.Count - 1
