@@ -38,6 +38,7 @@ Partial Public Class dbConnection
         ''' </summary>
         Public Function ToDataSet(Optional ByVal MaxRecordsPerTable As Integer = 1000) As DataSet
             Dim tbl As DataTable = ToDataTable()
+            If tbl Is Nothing Then Return Nothing
             Dim Res As New DataSet("ExternalData")
             Dim r As DataTable = tbl.Clone
             Res.Tables.Add(r)
@@ -62,7 +63,7 @@ Partial Public Class dbConnection
             ElseIf (db.DataSourceType = DataSourceTypeEnum.XML) Then
                 If Not GetDataOrFieldnamesXml(ObjectiveEnum.GetFieldNames) Then Return Nothing
             Else
-                If Not GetDataOrFieldnames(ObjectiveEnum.GetFieldNames) Then Return Nothing
+                If Not GetDataOrFieldnames(ObjectiveEnum.GetFieldNames, UseSqlAsIs) Then Return Nothing
             End If
             Return _FieldNames
         End Function
