@@ -259,7 +259,7 @@ Public Class AttachmentBrowser
 
                 Dim tmpFound As Boolean = False
                 For i As Integer = 0 To cboDocumentType.Items.Count - 1
-                    If cboDocumentType.Items(i).Tag.ToString.ToLower = IO.Path.GetExtension(dlg.FileName).Substring(1).ToLower Then
+                    If cboDocumentType.Items(i).Tag.ToString.ToLower = IO.Path.GetExtension(dlg.FileName).TrimStart("."c).ToLower Then
                         tmpFound = True
 
                         ' Once the type comes from the extension, the combo is locked so it cannot
@@ -590,6 +590,7 @@ Public Class AttachmentBrowser
                 CreateNew()
             Else
                 If lvwData.SelectedItems.Count > 0 Then
+                    SelectedDocument = CType(lvwData.SelectedItems(0).Tag, DocumentBase)
                     ShowDocument(CType(lvwData.SelectedItems(0).Tag, DocumentBase), lvwData.SelectedItems(0).DataRow)
                 End If
             End If
