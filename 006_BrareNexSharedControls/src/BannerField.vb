@@ -119,6 +119,8 @@ Public Class BannerField
                 ' Both labels are always created together, so both are removed together.
                 Parent.BannerContainer.Controls.Remove(lblCaption)
                 Parent.BannerContainer.Controls.Remove(lblValue)
+                lblCaption.Dispose()
+                lblValue.Dispose()
                 lblCaption = Nothing
                 lblValue = Nothing
             End If
