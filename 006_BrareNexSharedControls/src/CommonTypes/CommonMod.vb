@@ -278,12 +278,12 @@ Public Module CommonMod
         ' value is written through it.
         sht.MigrantRange.ResetRowColumn(R + 1, C + 1)
 
-        ' Check states are exported as text: Checked and TSUnchecked become "x", while Unchecked
-        ' and TSGrayed become a single space. Both are centred.
-        If Grd.GetCellCheck(R, C).IsIn(CheckEnum.Checked, CheckEnum.TSUnchecked) Then
+        ' Check states are exported as text: Checked and TSChecked become "x", while Unchecked,
+        ' TSUnchecked and TSGrayed become a single space. Both are centred.
+        If Grd.GetCellCheck(R, C).IsIn(CheckEnum.Checked, CheckEnum.TSChecked) Then
           sht.MigrantRange.Text = "x"
           DirectCast(cell.CellStyle, IExtendedFormat).HorizontalAlignment = ExcelHAlign.HAlignCenter
-        ElseIf Grd.GetCellCheck(R, C).IsIn(CheckEnum.Unchecked, CheckEnum.TSGrayed) Then
+        ElseIf Grd.GetCellCheck(R, C).IsIn(CheckEnum.Unchecked, CheckEnum.TSUnchecked, CheckEnum.TSGrayed) Then
           sht.MigrantRange.Text = " "
           DirectCast(cell.CellStyle, IExtendedFormat).HorizontalAlignment = ExcelHAlign.HAlignCenter
 
