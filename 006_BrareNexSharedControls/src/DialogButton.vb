@@ -408,11 +408,7 @@ Public Class DialogButton
     System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Hidden)> _
     Public Shadows Property Cursor() As Cursor
         Get
-            If Me.ButtonType = ButtonTypeEnum.None Then
-                Return MyBase.Cursor
-            Else
-                Return Cursors.Default
-            End If
+            Return MyBase.Cursor
         End Get
         Set(ByVal value As Cursor)
             MyBase.Cursor = value
