@@ -276,7 +276,7 @@ Public Class DocumentUploader
             ' source that supplied the name.
             If My.Computer.Clipboard.ContainsFileDropList Then
                 str = New FileStream(sc.Item(0), IO.FileMode.Open, FileAccess.Read)
-            ElseIf My.Computer.Clipboard.ContainsImage Then
+            ElseIf Not My.Computer.Clipboard.ContainsData("FileGroupDescriptor") AndAlso My.Computer.Clipboard.ContainsImage Then
                 str = New MemoryStream
                 My.Computer.Clipboard.GetImage.Save(str, System.Drawing.Imaging.ImageFormat.Jpeg)
                 str.Seek(0, System.IO.SeekOrigin.Begin)
