@@ -40,8 +40,8 @@ Friend Class DateValueCell
             Return OperatorSelector1.SelectedOperator
         End Get
         Set(value As OperatorExt)
-            ' While IsBusy is set, OperatorSelector1_Changed returns at once: no events, and
-            ' picker visibility and height stay as they were.
+            ' While IsBusy is set, OperatorSelector1_Changed updates picker visibility and height
+            ' but raises no events.
             IsBusy = True
             OperatorSelector1.SelectedOperator = value
             IsBusy = False
@@ -60,7 +60,7 @@ Friend Class DateValueCell
         End Set
     End Property
 
-    Private Sub dtpData_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs)
+    Private Sub dtpData_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles dtpTo.KeyDown, dtpFrom.KeyDown
         ' Enter returns focus to the grid; node must be set first.
         If e.KeyCode = Keys.Enter Then
             e.Handled = True : e.SuppressKeyPress = True
@@ -74,12 +74,10 @@ Friend Class DateValueCell
         RaiseEvent Changed_Value(Me)
     End Sub
     Private Sub OperatorSelector1_Changed(sender As OperatorSelector, NewOperator As OperatorExt) Handles OperatorSelector1.Changed
-        If IsBusy Then Exit Sub
-
         dtpTo.Enabled = NewOperator = OperatorExt.Between : dtpTo.Visible = dtpTo.Enabled
         ' Sized for one picker (20) or both (41); MinimumSize follows so the cell cannot be shrunk
         ' below it.
-        Me.Height = dtpTo.Enabled.ToValue(MinHeight2, MinHeight1) : Me.MinimumSize = New Size(Me.MinimumSize.Width, Me.Height)
+        Me.MinimumSize = New Size(Me.MinimumSize.Width, dtpTo.Enabled.ToValue(MinHeight2, MinHeight1)) : Me.Height = Me.MinimumSize.Height
         dtpFrom.Enabled = NewOperator <> OperatorExt.IsNull
         ' AllowNull is on before DBNull is assigned and off only after a date is restored.
         If Not dtpFrom.Enabled Then
@@ -88,6 +86,7 @@ Friend Class DateValueCell
             dtpFrom.Value = Today : dtpFrom.AllowNull = False
         End If
 
+        If IsBusy Then Exit Sub
         RaiseEvent Changed(Me)
         RaiseEvent Changed_Operator(Me)
     End Sub
