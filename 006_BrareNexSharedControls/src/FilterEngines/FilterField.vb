@@ -152,12 +152,16 @@ Namespace FilterEngines
             ' The sender must be the LinkLabel. The image turns red while hovered and back to
             ' green on leave.
             Dim CMD As LinkLabel = sender
+            Dim OldImage As Image = CMD.Image
             CMD.Image = Global.BrareNex.SharedControls.My.Resources.Add_FilterValueRed_16.ToBitmap
+            If OldImage IsNot Nothing Then OldImage.Dispose()
         End Sub
 
         Private Sub AddButton_MouseLeave(sender As Object, e As EventArgs)
             Dim CMD As LinkLabel = sender
+            Dim OldImage As Image = CMD.Image
             CMD.Image = Global.BrareNex.SharedControls.My.Resources.Add_FilterValueGreen_16.ToBitmap
+            If OldImage IsNot Nothing Then OldImage.Dispose()
         End Sub
 
         Sub New()
@@ -394,8 +398,12 @@ Namespace FilterEngines
                             IncludeNull = True
                         Else
                             If ValuesSQL <> "" Then ValuesSQL &= ", "
-                            ' Values go in as their trimmed ToString text, unquoted.
-                            ValuesSQL &= Me.FieldValues(Index).Value.ToString.Trim
+                            ' Values go in as their trimmed ToString text. Text values are quoted.
+                            If TypeOf Me.FieldValues(Index).Value Is String Then
+                                ValuesSQL &= "'" & Me.FieldValues(Index).Value.ToString.Trim.Replace("'", "''") & "'"
+                            Else
+                                ValuesSQL &= Me.FieldValues(Index).Value.ToString.Trim
+                            End If
                         End If
                     End If
                 End If
