@@ -839,7 +839,7 @@ Public Class FilterEngine
             Text = Src.Text
             Me.CheckedByDefault = Src.CheckedByDefault
             ' Set after CheckedByDefault so both come from Src.
-            Checked = Src.Checked
+            Checked = Src.Checked AndAlso Src.HasAccess
             ' A disabled row keeps the gray that Enabled = False applied.
             If Src.ForeColor <> Color.Empty AndAlso Enabled Then ForeColor = Src.ForeColor
             If Src.FontBold Then FontBold = True
