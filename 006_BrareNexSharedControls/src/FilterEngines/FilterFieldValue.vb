@@ -241,13 +241,13 @@ Namespace FilterEngines
         End Sub
 
         Public Sub CopyFrom(Fld As BrareNex.SharedControls.FilterEngines.FilterFieldValue)
-            ' HasAccess is assigned after Checked, and its setter sets Checked again: to the
-            ' CheckedByDefault copied just below it, or to False.
+            ' HasAccess is assigned first, because its setter also sets Checked and Enabled;
+            ' the values copied after it then take effect.
+            Me.HasAccess = Fld.HasAccess
             Me.Checked = Fld.Checked
             Me.CheckedByDefault = Fld.CheckedByDefault
             Me.Enabled = Fld.Enabled
             Me.FontBold = Fld.FontBold
-            Me.HasAccess = Fld.HasAccess
             Me.Text = Fld.Text
             Me.TextColor = Fld.TextColor
             Me.ToolTip = Fld.ToolTip
@@ -304,6 +304,7 @@ Namespace FilterEngines
             If IsDBNull(Value) Then
                 MyOperator = "IS"
             Else
+                If TypeOf Value Is DateTime Then Item = CDate(Value).ToString("yyyy-MM-ddTHH:mm:ss.fff", Globalization.CultureInfo.InvariantCulture)
                 If _FilterField.DataType_AsType.Equals(GetType(String)) OrElse _
                     _FilterField.DataType_AsType.Equals(GetType(DateTime)) Then _
                     Item = "'" & Item.Replace("'", "''") & "'"
