@@ -100,11 +100,15 @@ Public Class DateFieldValueNode
     End Sub
 
     Private Sub lnkClose_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles lnkClose.MouseEnter
+        Dim oldImage As System.Drawing.Image = lnkClose.Image
         lnkClose.Image = My.Resources.Remove_FilterValueRed_16.ToBitmap
+        If oldImage IsNot Nothing Then oldImage.Dispose()
     End Sub
 
     Private Sub lnkClose_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles lnkClose.MouseLeave
+        Dim oldImage As System.Drawing.Image = lnkClose.Image
         lnkClose.Image = My.Resources.Remove_FilterValueBlack_16.ToBitmap
+        If oldImage IsNot Nothing Then oldImage.Dispose()
     End Sub
 
     Private Sub DateFieldValueNode_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) _
