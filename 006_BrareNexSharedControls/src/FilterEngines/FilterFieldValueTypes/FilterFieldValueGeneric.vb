@@ -71,7 +71,7 @@ Namespace FilterEngines.FilterFieldValueTypes
       End If
 
       ' Give it a height and Add it
-      Me.Node.Height = Me.Node.CustomControl.Height
+      If Not Me.Node.CustomControl Is Nothing Then Me.Node.Height = Me.Node.CustomControl.Height
       Me.FilterField.Node.Nodes.Add(Me.Node)
       Me.Node.Checked = True
 
@@ -207,6 +207,7 @@ Namespace FilterEngines.FilterFieldValueTypes
       ' inserted bare.
       If ReturnStr.Contains("@Value1") Then
         Dim strVal As String = Me.Value1.ToString.Trim
+        If Me.FilterField.DataType = SqlDbType.DateTime Then strVal = CDate(Value1).ToString("yyyyMMdd HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture)
         If StoreFormat <> "" Then strVal = Format(Value1, StoreFormat)
         If Me.FilterField.DataType = SqlDbType.DateTime Then strVal = "'" & strVal & "'"
         ReturnStr = ReturnStr.Replace("@Value1", strVal)
@@ -214,6 +215,7 @@ Namespace FilterEngines.FilterFieldValueTypes
 
       If ReturnStr.Contains("@Value2") Then
         Dim strVal As String = Me.Value2.ToString.Trim
+        If Me.FilterField.DataType = SqlDbType.DateTime Then strVal = CDate(Value2).ToString("yyyyMMdd HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture)
         If StoreFormat <> "" Then strVal = Format(Value2, StoreFormat)
         If Me.FilterField.DataType = SqlDbType.DateTime Then strVal = "'" & strVal & "'"
         ReturnStr = ReturnStr.Replace("@Value2", strVal)
