@@ -200,14 +200,13 @@ Public Class PRFilterEngine
         On Error Resume Next
         RaiseEvent KeyDown(Me, e)
 
+        ' Only Enter is marked handled and its KeyPress suppressed, once KeyDown subscribers
+        ' have run and the filter is applied.
         If e.KeyCode = Keys.Enter Then
             Me.PerformApply()
+            e.Handled = True
+            e.SuppressKeyPress = True
         End If
-
-        ' Every key, not only Enter, is marked handled and its KeyPress suppressed once KeyDown
-        ' subscribers and the Enter check have run.
-        e.Handled = True
-        e.SuppressKeyPress = True
 
     End Sub
 
