@@ -61,7 +61,8 @@ Public Class HtmlEditor
         Set(value As String)
             ' The value decides where it goes. Text starting with "<html" (any case) replaces the
             ' whole document. Other markup replaces only the body. Plain text is built into a full
-            ' document using DefaultBodyStyle. Nothing throws at ToLower.
+            ' document using DefaultBodyStyle. Nothing is treated as empty text.
+            If value Is Nothing Then value = ""
             If value.ToLower.Trim.StartsWith("<html") Then
                 OuterHtml = value
             ElseIf value.Trim.StartsWith("<") Then
