@@ -129,7 +129,7 @@ Public Class HtmlTextbox
 
 
             Catch ex As Exception
-
+                Throw
             Finally
                 sw = Nothing
                 s = Nothing
@@ -210,7 +210,7 @@ Public Class HtmlTextbox
 
                     txtEditor.LoadXml(New MemoryStream(ss), txtEditor.BaseUri)
                 Catch ex As Exception
-
+                    Throw
                 Finally
                     sw = Nothing
                     s = Nothing
@@ -305,6 +305,7 @@ Public Class HtmlTextbox
 
         Finally
             z.Close()
+            z.Dispose()
             z = Nothing
         End Try
     End Sub
