@@ -171,10 +171,9 @@ Imports BrareNex.Libraries
                         If (Lst.Item(Ix).ToLower.Trim.EndsWith("." & ValidExtensions(Ix2))) Then
                             SelectedImage = Drawing.Image.FromFile(Lst.Item(Ix))
                             RaiseChangedEvent(ImageChangeMethodEnum.Pasted)
-                            ' This leaves only the extension loop. Every matching file in the drop
-                            ' list is therefore loaded and raises its own event, and the last
-                            ' match stays selected.
-                            Exit For
+                            ' This leaves the handler, so only the first matching file in the
+                            ' drop list is loaded, raises the event and stays selected.
+                            Exit Sub
                         End If
                     Next
                 Next
@@ -203,6 +202,7 @@ Imports BrareNex.Libraries
             ' A modal dialog blocks until the viewer is closed, while Show returns at once.
             If (Me.ViewImageInModelDialog) Then
                 ImgF.ShowDialog()
+                ImgF.Dispose()
             Else
                 ImgF.Show()
             End If
@@ -217,6 +217,7 @@ Imports BrareNex.Libraries
         Try
             If (SelectedImage IsNot Nothing) Then My.Computer.Clipboard.SetImage(SelectedImage)
         Catch ex As Exception
+            ErrorBox.Show(ex, "Error Copying Image", Nothing)
         End Try
     End Sub
 
