@@ -522,6 +522,7 @@ Public Class ListManager
                 frmV = New ExcelReportPrompt(ex, True)
             Finally
                 frmV.ShowDialog()
+                frmV.Dispose()
                 frmV = Nothing
             End Try
         Else
