@@ -211,12 +211,12 @@ Public Class PRListView
             For n As Integer = StartNr To StartNr + Tbl.Rows.Count - 1
                 Dim Li As PRListViewItem
                 ' With CheckForExistingItems, a row whose key is already listed repopulates that
-                ' item and leaves its preallocated row unfilled.
+                ' item and leaves one trailing preallocated row unfilled.
                 If Options.CheckForExistingItems AndAlso Me.Items.IndexOf(Tbl.Rows(n - StartNr)(Me.PrimaryKeyColumn.FieldName)) >= 0 Then
                     Li = Items(Items.IndexOf(Tbl.Rows(n - StartNr)(Me.PrimaryKeyColumn.FieldName)))
                     NrSkipped += 1
                 Else
-                    Li = Items(n)
+                    Li = Items(n - NrSkipped)
                 End If
                 Li.Populate(Tbl.Rows(n - StartNr), Options.StoreDataRow, MissingFromTable)
                 ' The item records its own exception; only BreakOnError turns it into a throw, and
