@@ -32,6 +32,7 @@ Namespace ListViews
                 ' Binding pushes this object's stored caption, width, format and visibility onto
                 ' the grid column, replacing whatever that column held.
                 RefreshControl()
+                If _C1Col IsNot Nothing Then _C1Col.Width = _Width
             End Set
         End Property
 
@@ -147,8 +148,7 @@ Namespace ListViews
         Public Property Width() As Integer
             Get
                 ' A bound column reports the grid's live width, which can differ from _Width after
-                ' a user resize. Any setter here calls RefreshControl, which writes _Width back to
-                ' the grid.
+                ' a user resize. Only the Width setter and binding write _Width back to the grid.
                 If _C1Col IsNot Nothing Then
                     Return _C1Col.Width
                 Else
@@ -158,6 +158,7 @@ Namespace ListViews
             Set(ByVal Value As Integer)
                 _Width = Value
                 RefreshControl()
+                If _C1Col IsNot Nothing Then _C1Col.Width = _Width
             End Set
         End Property
 
@@ -200,7 +201,6 @@ Namespace ListViews
                 .Format = MyBase.DisplayFormat
                 .Visible = _Visible
                 .Caption = MyBase.Text
-                .Width = _Width
             End With
         End Sub
 
