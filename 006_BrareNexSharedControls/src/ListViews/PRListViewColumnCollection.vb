@@ -33,7 +33,13 @@ Namespace ListViews
                 Return CType(_Parent.grdData.Cols(CType(Index + 1, Integer)).UserData, PRListViewColumn)
             End Get
             Set(ByVal Value As PRListViewColumn)
-                _Parent.grdData.Cols(CType(Index + 1, Integer)).UserData = Value
+                Dim C1Col As C1.Win.C1FlexGrid.Column = _Parent.grdData.Cols(CType(Index + 1, Integer))
+                If Value IsNot Nothing AndAlso Value.C1Col IsNot Nothing AndAlso Value.C1Col IsNot C1Col Then
+                    Value = CType(Value.Clone, PRListViewColumn)
+                End If
+                If C1Col.UserData IsNot Nothing AndAlso C1Col.UserData IsNot Value Then CType(C1Col.UserData, PRListViewColumn).C1Col = Nothing
+                C1Col.UserData = Value
+                If Value IsNot Nothing Then Value.C1Col = C1Col
             End Set
         End Property
         Default Public Property Item(ByVal FieldNameOrKey As String) As PRListViewColumn
@@ -169,7 +175,7 @@ Namespace ListViews
         End Sub
 
         Public Shadows Sub RemoveAt(ByVal Index As Integer)
-            _Parent.grdData.Cols.Remove(Index)
+            _Parent.grdData.Cols.Remove(Index + 1)
         End Sub
 
         ''' <summary>
@@ -201,7 +207,7 @@ Namespace ListViews
         End Sub
 
         Protected Overrides Sub OnSet(ByVal index As Integer, ByVal oldValue As Object, ByVal newValue As Object)
-            ' Replaces only the UserData. The new column object is not bound to the grid column.
+            ' Replaces the UserData and binds the new column object to the grid column.
             Item(index) = CType(newValue, PRListViewColumn)
         End Sub
 
