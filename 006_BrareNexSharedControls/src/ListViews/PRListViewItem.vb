@@ -1,3 +1,4 @@
+Imports BrareNex.Common.Extensions
 Namespace ListViews
     ''' <summary>
     ''' A row of PRListView. Its data lives in the grid row. Grid row 0 is the header, so list index
@@ -36,16 +37,16 @@ Namespace ListViews
 
         Public Property ID() As Object
             Get
-                ' Only a VarChar key is handled as a string. Every other key type, including
-                ' NVarChar, is read and written as Integer.
-                If PRListView.PrimaryKeyColumn.DataType = SqlDbType.VarChar Then
+                ' Text keys (VarChar, NVarChar, Char, NChar and the like) are handled as strings. Every
+                ' other key type is read and written as Integer.
+                If PRListView.PrimaryKeyColumn.DataType.IsString Then
                     Return ID_AsString
                 Else
                     Return ID_AsInt
                 End If
             End Get
             Set(ByVal Value As Object)
-                If PRListView.PrimaryKeyColumn.DataType = SqlDbType.VarChar Then
+                If PRListView.PrimaryKeyColumn.DataType.IsString Then
                     ' A Nothing value throws here on ToString. Non-numeric values throw on the
                     ' Integer path below.
                     C1Row.Item(0) = Value.ToString
