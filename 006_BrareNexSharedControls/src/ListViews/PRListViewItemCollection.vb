@@ -1,3 +1,4 @@
+Imports BrareNex.Common.Extensions
 Namespace ListViews
     ''' <summary>
     ''' Items live in the UserData of grid rows. Row 0 is the header, so list index i is grid row i
@@ -81,7 +82,7 @@ Namespace ListViews
 
                 ' An empty Key throws on Substring(1).
                 ID = Key.Substring(1).Trim.ToLower 'Remove leading * and trim
-                DataTypeIsNotString = (PRListView.PrimaryKeyColumn.DataType <> SqlDbType.VarChar)
+                DataTypeIsNotString = Not PRListView.PrimaryKeyColumn.DataType.IsString
 
                 For i As Integer = 0 To Me.Count - 1
                     If DataTypeIsNotString Then
