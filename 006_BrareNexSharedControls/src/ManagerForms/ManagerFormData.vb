@@ -80,6 +80,7 @@ Namespace ManagerForms
                 Return True
             End Get
             Set(value As Boolean)
+                If Not value Then Return
                 For idx As Integer = 0 To Me.Count - 1
                     Me(idx).Width = 100
                 Next
