@@ -207,7 +207,7 @@ Public Class NumericTextbox
         Me.IsBusy = True
         ' While focused the raw value is shown without grouping, because Val stops at the first
         ' comma: Val("1,234.50") gives 1, while "1234.5" reads back whole on Leave.
-        Me.txtMain.Text = Me.Value.ToString().Trim()
+        Me.txtMain.Text = Me.Value.ToString(System.Globalization.CultureInfo.InvariantCulture).Trim()
         Me.IsBusy = False
     End Sub
 
