@@ -224,12 +224,12 @@ Public Class PRCombobox
         End Function
         Public Function Add(ByVal Code As String, ByVal Text As String, Optional ByVal ImageIndex As Integer = -1) As ComboItemExt
             Dim NewItm As New ComboItemExt(Parent, New BrareNex.Libraries.ComboItem(Code, Text) With {.Image = New ComboItem.ItemImage(ImageIndex, True)})
-            Dim Index = Me.Add(NewItm)
+            Dim Index = Parent.cboData.Items.Add(NewItm.zBaseItem)
             Return NewItm
         End Function
         Public Function Add(ByVal ID As Integer, ByVal Text As String, Optional ByVal ImageIndex As Integer = -1) As ComboItem
             Dim NewItm As New ComboItemExt(Parent, New BrareNex.Libraries.ComboItem(ID, Text) With {.Image = New ComboItem.ItemImage(ImageIndex, True)})
-            Dim Index = Me.Add(NewItm)
+            Dim Index = Parent.cboData.Items.Add(NewItm.zBaseItem)
             Return NewItm
         End Function
         ''' <summary>
@@ -479,7 +479,7 @@ Public Class PRCombobox
             RaiseEvent OnPopulatingItem(Me, eA)
             If Not eA.Cancel Then Me.Items.Add(eA.Item)
         Next
-        If SelectFirst And Items.Count > 0 Then Me.SelectedIndex = 0
+        If SelectFirst And Me.Items.Count > 0 Then Me.SelectedIndex = 0
     End Sub
     ''' <summary>
     ''' Unlike the combo's prefix search, this needs the whole text to match, ignoring case and
