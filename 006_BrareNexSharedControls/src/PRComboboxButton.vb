@@ -128,7 +128,9 @@ Public Class PRComboboxButton
             End Get
         End Property
         Public Sub RemoveAt(ByVal Index As Integer)
+            Dim WasSelected As Boolean = Parent.mnuItems.Items(Index).Tag Is Parent._SelectedItem
             Parent.mnuItems.Items.RemoveAt(Index)
+            If WasSelected Then Parent.DropRemovedSelection()
         End Sub
         ''' <summary>
         ''' Matches by ID and Code key, not by reference, and removes only the first match; an item
@@ -137,11 +139,14 @@ Public Class PRComboboxButton
         Public Sub Remove(ByVal itmX As BrareNex.Libraries.ComboItem)
             Dim KeyDepartment As Integer = IndexOf(itmX)
             If KeyDepartment >= 0 Then
+                Dim WasSelected As Boolean = Parent.mnuItems.Items(KeyDepartment).Tag Is Parent._SelectedItem
                 Parent.mnuItems.Items.RemoveAt(KeyDepartment)
+                If WasSelected Then Parent.DropRemovedSelection()
             End If
         End Sub
         Public Sub Clear()
             Parent.mnuItems.Items.Clear()
+            Parent.DropRemovedSelection()
         End Sub
         Public Function IndexOf(ByVal ID As Integer) As Integer
             Dim IC As Integer = Count - 1
@@ -329,6 +334,14 @@ Public Class PRComboboxButton
         Dim CtlItm As ComponentFactory.Krypton.Toolkit.KryptonContextMenuItem = sender
         SelectedItem = CtlItm.Tag
         CtlItm = Nothing
+    End Sub
+
+    Private Sub DropRemovedSelection()
+        If _SelectedItem Is Nothing Then Exit Sub
+        _SelectedItem = Nothing
+        btnCombo.Text = NullText
+        btnCombo.Values.Image = NullImage
+        RaiseEvent SelectedIndexChanged(Me, New EventArgs)
     End Sub
 
     Public Function SelectItem(ByVal ID As Integer, Optional ByVal UnselectIfNotFound As Boolean = False) As Boolean
