@@ -359,10 +359,17 @@ Public Class PRComboboxButtonNew
             End If
             ' Verify if new value is ok
             Dim e As New PRCombobox.SelectedIndexChangingArgs(currV, newV)
-            ' Handlers can veto the change. On cancel nothing is updated and SelectedIndexChanged
-            ' is not raised.
+            ' Handlers can veto the change. On cancel the button checks are put back to match the
+            ' current selection, nothing else is updated and SelectedIndexChanged is not raised.
             RaiseEvent SelectedIndexChanging(Me, e)
-            If e.Cancel Then Exit Property
+            If e.Cancel Then
+                IsBusy = True
+                For i As Integer = 0 To Items.Count - 1
+                    CType(btnCombo.SubItems(i + 1), DevComponents.DotNetBar.ButtonItem).Checked = (i = currV)
+                Next
+                IsBusy = False
+                Exit Property
+            End If
 
             _SelectedItem = value
             If Not _SelectedItem Is Nothing Then
