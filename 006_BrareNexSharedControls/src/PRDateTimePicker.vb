@@ -171,7 +171,7 @@ Public Class PRDateTimePicker
             ' Lowercase "m" means minutes in .NET format strings, so "yyyy-MM-dd" does not match
             ' and the picked day stays at midnight. With a format showing time and a current value
             ' of 14:05:09, picking a day gives that day at 14:05:09.
-            If (DisplayFormatCustom.ToLower.Contains("h")) OrElse ((DisplayFormatCustom.Contains("m")) AndAlso (Me.Value.IsNull = False)) Then
+            If ((DisplayFormatCustom.ToLower.Contains("h")) OrElse (DisplayFormatCustom.Contains("m"))) AndAlso (Me.Value.IsNull = False) Then
                 tmpDate = New Date(tmpDate.Year, tmpDate.Month, tmpDate.Day, Me.Value.Value.Hour, Me.Value.Value.Minute, Me.Value.Value.Second)
             End If
 
