@@ -64,7 +64,14 @@ Public Class ExcelReportControl
     End Function
 
     Public Sub Clear()
+        Dim pages(tabMain.TabPages.Count - 1) As Control
+        For i As Integer = 0 To tabMain.TabPages.Count - 1
+            pages(i) = tabMain.TabPages(i)
+        Next
         tabMain.TabPages.Clear()
+        For Each page As Control In pages
+            page.Dispose()
+        Next
     End Sub
 
     Public Sub OpenTab(ByVal TabName As String)
@@ -186,6 +193,7 @@ Public Class ExcelReportControl
             ' True blocks until the dialog closes; False returns while the dialog is still open.
             If ShowDialog = True Then
                 sForm.ShowDialog()
+                sForm.Dispose()
             Else
                 sForm.Show()
             End If
@@ -267,6 +275,8 @@ Public Class ExcelReportControl
         Dim aGrid As C1FlexGrid = cmsGrouping.Tag
         Dim Idx As Integer = sender.Tag
 
+        ' Subtotal groups only adjacent equal values, so the rows are sorted on the column first.
+        aGrid.Sort(SortFlags.Ascending, Idx)
         For iCol As Integer = 0 To aGrid.Cols.Count - 1
             Dim UD = aGrid.Cols(iCol).UserData
             ' Only columns whose UserData holds an AggregateEnum get a subtotal, grouped at level

@@ -536,10 +536,13 @@ namespace C1.Win.C1FlexGrid
             try { Clipboard.SetText(text); } catch (Exception) { }
         }
 
-        void Sort(int c)
+        void Sort(int c) => Sort(sortCol == c && !sortDesc ? SortFlags.Descending : SortFlags.Ascending, c);
+
+        /// <summary>Sorts the data rows on column c, equal rows keeping their order; a grid with node rows is left as it is.</summary>
+        public void Sort(SortFlags order, int c)
         {
             if (Rows.list.Any(x => x.IsNode)) return;
-            sortDesc = sortCol == c && !sortDesc; sortCol = c;
+            sortDesc = order == SortFlags.Descending; sortCol = c;
             var body = Rows.list.Skip(Rows.Fixed).Where(x => x != newRow).ToList();
             var key = C(c);
             Comparison<Row> cmp = (a, b) =>

@@ -13,6 +13,7 @@ namespace C1.Win.C1FlexGrid
     public enum AllowResizingEnum { None, Columns, Rows, Both }
     // None, SingleColumn and MultiColumn keep the order the callers' own enum relies on.
     public enum AllowSortingEnum { None, SingleColumn, MultiColumn, Free }
+    public enum SortFlags { Ascending = 1, Descending = 2 }
     public enum AutoSearchEnum { None, FromTop, FromCursor }
     public enum CellStyleEnum { Normal, Alternate, Fixed, Highlight, Focus, Frozen, NewRow, Subtotal0 }
     // TS values are the plain ones plus 3 (the callers shift between them by adding 3).
