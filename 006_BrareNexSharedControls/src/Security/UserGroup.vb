@@ -102,7 +102,7 @@ Namespace Security
             ' The base constructor that takes no row is used, so the row is read once, through
             ' this class's LoadData.
             MyBase.New()
-            LoadData(Row, UserRoles, GroupRoles)
+            LoadData(Row, GroupRoles, UserRoles)
         End Sub
 
         Public Overridable Sub Clear()
