@@ -36,11 +36,12 @@ Public Class Html_Hyperlink
         Set(value As String)
             ' Only the text between the first ">" and the next "</" is kept, and it goes into the
             ' address box. For example, "<a href=""x"">Home</a>" gives "Home". Without a "</"
-            ' after that ">", Substring throws.
+            ' after that ">", the rest of the text is kept.
             value = value.Trim
             Dim pos As Integer = value.IndexOf(">") + 1
             Dim item As String = value.Substring(pos)
             pos = item.IndexOf("</")
+            If pos < 0 Then pos = item.Length
             txtAddress.SetValue(item.Substring(0, pos))
         End Set
     End Property
@@ -72,7 +73,7 @@ Public Class Html_Hyperlink
         Dim link As String = ""
         If strOldLink.Trim <> "" Then dlg.Hyperlink = strOldLink
         If dlg.ShowDialog = Windows.Forms.DialogResult.OK Then link = dlg.Hyperlink
-        dlg.Close()
+        dlg.Dispose()
         dlg = Nothing
         Return link
 
