@@ -4,7 +4,7 @@ Imports System.Web.UI.WebControls
 Imports System.ComponentModel
 
 Namespace Web
-    <ParseChildren(True), ToolboxData("<{0}:LegendViewer runat=server></{0}:ScheduleView>"), _
+    <ParseChildren(True), ToolboxData("<{0}:LegendViewer runat=server></{0}:LegendViewer>"), _
     DefaultProperty("Items")> _
     Public Class LegendViewer
         Inherits WebControl
