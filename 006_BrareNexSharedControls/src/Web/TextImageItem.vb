@@ -246,13 +246,14 @@ Public Class TextImageItem
     ''' in a Click handler, are not reflected until the next request.
     ''' </summary>
     Private Sub TextImageItem_Load(sender As Object, e As EventArgs) Handles Me.Load
+        EnsureID()
         Dim tblMain = New Table
         With tblMain
             .CellPadding = 2
             .CellSpacing = 1
             ' Child IDs are prefixed with this control's ID because WebControl is not a naming
-            ' container. Several items in one container therefore need distinct IDs, or their
-            ' children collide.
+            ' container. An item without an ID is given an automatic one above, so the children
+            ' of several items in one container stay distinct.
             .ID = Me.ID & "_TextImageItem_Table"
             .BorderStyle = BorderStyle.None
             .BorderWidth = New Unit(0, UnitType.Pixel)
