@@ -91,6 +91,8 @@ Public Class WizardResultBox
           strMsg = _ErrorString
         ElseIf Result = WizardResultEnum.Warnings Then
           strMsg = _WarningString
+        Else
+          strMsg = String.Empty
         End If
       End If
 
