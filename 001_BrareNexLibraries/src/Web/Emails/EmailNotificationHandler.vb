@@ -195,7 +195,7 @@ Namespace Web.Emails
 					' becomes the foreign key for the recipient rows.
 					Dim cm As New SqlCommand(FormatStr(
 							"INSERT INTO {0} (EmailAccountID, Subject, Message) " & _
-							"VALUES (@EmailAccountID, @Subject, @Message);SELECT @@IDENTITY", TableName_Notification), cnMain, Transaction)
+							"VALUES (@EmailAccountID, @Subject, @Message);SELECT SCOPE_IDENTITY()", TableName_Notification), cnMain, Transaction)
 					cm.Parameters.Add("@EmailAccountID", SqlDbType.SmallInt).Value = Account.EmailAccountID
 					cm.Parameters.Add("@Subject", SqlDbType.VarChar).Value = Msg.Subject
 					cm.Parameters.Add("@Message", SqlDbType.Text).Value = Msg.Body
@@ -219,7 +219,7 @@ Namespace Web.Emails
 						For i As Integer = 0 To Msg.Bcc.Count - 1
 							cm = New SqlCommand(FormatStr(
 									"INSERT INTO {0} (EmailAccountID, Subject, Message) " & _
-									"VALUES (@EmailAccountID, @Subject, @Message);SELECT @@IDENTITY", TableName_Notification), cnMain, Transaction)
+									"VALUES (@EmailAccountID, @Subject, @Message);SELECT SCOPE_IDENTITY()", TableName_Notification), cnMain, Transaction)
 							cm.Parameters.Add("@EmailAccountID", SqlDbType.SmallInt).Value = Account.EmailAccountID
 							cm.Parameters.Add("@Subject", SqlDbType.VarChar).Value = Msg.Subject
 							cm.Parameters.Add("@Message", SqlDbType.Text).Value = Msg.Body

@@ -137,9 +137,9 @@ Namespace Web.Emails
                 End If
 
                 If Account.IsDelayed Then
-                    ' @@IDENTITY returns the key of the row just inserted. It is needed before the
-                    ' recipient rows can reference it.
-                    Dim cmd As New SqlClient.SqlCommand(FormatStr("INSERT INTO {0} (EmailAccountID, Subject, Message) VALUES (@EmailAccountID, @Subject, @Message);SELECT @@IDENTITY", _
+                    ' SCOPE_IDENTITY() returns the key of the row just inserted, not of one a trigger
+                    ' added. It is needed before the recipient rows can reference it.
+                    Dim cmd As New SqlClient.SqlCommand(FormatStr("INSERT INTO {0} (EmailAccountID, Subject, Message) VALUES (@EmailAccountID, @Subject, @Message);SELECT SCOPE_IDENTITY()", _
                                                                   TableName_Notification), cnMain)
                     cmd.Parameters.Add("@EmailAccountID", SqlDbType.SmallInt).Value = Account.EmailAccountID
                     cmd.Parameters.Add("@Subject", SqlDbType.VarChar).Value = Msg.Subject
@@ -165,7 +165,7 @@ Namespace Web.Emails
                             ' Each blind recipient gets a separate notification row of its own.
                             ' This keeps Bcc addresses out of the recipient rows that share a
                             ' notification with the To list.
-                            cmd = New SqlClient.SqlCommand(FormatStr("INSERT INTO {0} (EmailAccountID, Subject, Message) VALUES (@EmailAccountID, @Subject, @Message);SELECT @@IDENTITY", _
+                            cmd = New SqlClient.SqlCommand(FormatStr("INSERT INTO {0} (EmailAccountID, Subject, Message) VALUES (@EmailAccountID, @Subject, @Message);SELECT SCOPE_IDENTITY()", _
                                                                      TableName_Notification), cnMain)
                             cmd.Parameters.Add("@EmailAccountID", SqlDbType.SmallInt).Value = Account.EmailAccountID
                             cmd.Parameters.Add("@Subject", SqlDbType.VarChar).Value = Msg.Subject
