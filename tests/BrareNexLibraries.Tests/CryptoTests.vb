@@ -12,6 +12,9 @@ Public Class CryptoTests
             Assert.Equal(Longest, PRCrypto.Decrypt("Key1", PRCrypto.Encrypt("Key1", Longest)))
             Assert.Equal(Longest, BrareNex.Libraries.Security.PRCrypto.Decrypt("Key1", BrareNex.Libraries.Security.PRCrypto.Encrypt("Key1", Longest)))
         Next
+        ' A value longer than MaxLength is not cut short.
+        Assert.Equal("HELLO 42", PRCrypto.Decrypt("Key1", PRCrypto.Encrypt("Key1", "HELLO 42", 8, 4), 8, 4))
+        Assert.Equal("HELLO 42", BrareNex.Libraries.Security.PRCrypto.Decrypt("Key1", BrareNex.Libraries.Security.PRCrypto.Encrypt("Key1", "HELLO 42", 8, 4), 8, 4))
     End Sub
 
     <Fact>
@@ -23,5 +26,6 @@ Public Class CryptoTests
         Dim Rij As String = BrareNex.Libraries.Security.Encryption.EncryptRijndael_ToString("ünïcode", "k1", "iv")
         Assert.Equal("ünïcode", BrareNex.Libraries.Security.Encryption.DecryptRijndael_FromString(Rij, "k1", "iv"))
         Assert.Equal("bad", BrareNex.Libraries.Security.Encryption.DecryptRijndael_FromString(Rij, "k2", "iv", "bad"))
+        Assert.Equal("plain", BrareNex.Libraries.Security.Encryption.DecryptRijndael_FromBytes(BrareNex.Libraries.Security.Encryption.EncryptRijndael_ToBytes("plain")))
     End Sub
 End Class

@@ -28,6 +28,7 @@ Public Class DataTests
 
     <Fact>
     Public Sub DateField_TakesNoTextAndCopiesKeepEverything()
+        Assert.True(IsDBNull(New DataField("Due", SqlDbType.DateTime).Value))
         Dim Fld As New DataField("Due", SqlDbType.DateTime, "Due date", True, DataField.FieldUpdatableEnum.InsertOnly)
         Fld.Value = "not a date"
         Assert.True(IsDBNull(Fld.Value))

@@ -20,6 +20,10 @@ Public Class StateAndScheduleTests
         Dim Rij As New StateSerializer
         Rij.FromKey(State.ToKey("pw", "init"), "pw", "init")
         Assert.Equal("Name = 'x'", Rij.GetValue("Filter"))
+
+        Dim Note As New StateSerializer
+        Note.SetValue("Note", "two" & vbCrLf & "lines")
+        Assert.Equal("two" & vbCrLf & "lines", New StateSerializer(Note.ToString()).GetValue("Note"))
     End Sub
 
     <Fact>
@@ -41,5 +45,7 @@ Public Class StateAndScheduleTests
         Assert.False(OtherDay.ExecuteNow())
         Assert.Equal("Every day @ 00:00", Daily.ToString())
         Assert.Throws(Of InvalidCastException)(Sub() Daily.RunAt = "8pm")
+        Assert.Throws(Of InvalidCastException)(Sub() Daily.RunAt = "25:00")
+        Assert.Equal("day " & Now.Day.ToString(), ScheduledTask.FormatString("day [d]"))
     End Sub
 End Class

@@ -23,6 +23,13 @@ Public Class TextAndFileTests
             Assert.Equal({"Item", "Qty"}, Back.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName).ToArray())
             Assert.Equal("Pears", Back.Rows(1)("Item"))
             Assert.Equal("5", Back.Rows(1)("Qty").ToString())
+            ' A second table goes into the same workbook as a new sheet.
+            Dim Prices As New DataTable("Prices")
+            Prices.Columns.Add("Item", GetType(String))
+            Prices.Rows.Add("Plums")
+            WriteExcel(Prices, Fn, "Prices")
+            Assert.Equal("Plums", DataServices.FromExcel(Fn, "Prices").Rows(0)("Item"))
+            Assert.Equal(2, DataServices.FromExcel(Fn, "Stock").Rows.Count)
         Finally
             IO.File.Delete(Fn)
         End Try

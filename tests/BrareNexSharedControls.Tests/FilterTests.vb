@@ -51,6 +51,14 @@ Public Class FilterTests
         Dim Params As DataFields = Nothing
         Assert.Equal("((StatusID IN (-1, 5, 7))) AND ((Name LIKE @Name_0))", E.BuildSQL(Params))
         Assert.Equal("%O'Brien%", Params(0).Value)
+        ' Text codes of a lookup go into the IN list quoted.
+        Dim Region As New FilterField(FilterFieldTypeEnum.StandardLookup) With {.FieldName = "Region", .DataType = SqlDbType.VarChar, .Text = "Region", .InvisibleValue = "-"}
+        E.Fields.Add(Region)
+        Dim Codes As New DataTable
+        Codes.Columns.Add("Code", GetType(String)) : Codes.Columns.Add("Name", GetType(String))
+        Codes.Rows.Add("N", "North") : Codes.Rows.Add("O'S", "Outer South")
+        Region.PopulateValues(Codes, "Code", "Name")
+        Assert.Equal("((Region IN ('-', 'N', 'O''S')))", Region.BuildSQL())
         F.Close()
     End Sub
 

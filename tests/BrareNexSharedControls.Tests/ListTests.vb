@@ -41,6 +41,37 @@ Public Class ListTests
     End Sub
 
     <Fact>
+    Sub PRListViewMergesRowsKeepsTextKeysAndRemovesColumns()
+        Dim L As New PRListView
+        Dim F = Host(L)
+        AddColumns(L)
+        L.Populate(People())
+        ' Without ClearFirst, a listed key is refilled in place and new keys follow it.
+        Dim More = People().Clone()
+        More.Rows.Add(2, "Alan T.", New Date(1912, 6, 23)) : More.Rows.Add(4, "Edsger", New Date(1930, 5, 11))
+        L.Populate(More, False)
+        Assert.Equal({1, 2, 3, 4}, L.Items.GetIDs_AsInteger())
+        Assert.Equal("Alan T.", L.Items(1)("Name").Value)
+        Assert.Equal("Edsger", L.Items(3)("Name").Value)
+        L.Columns.RemoveAt(0)
+        Assert.Equal("Born", L.Columns(0).FieldName)
+        Assert.Equal({1, 2, 3, 4}, L.Items.GetIDs_AsInteger())
+        F.Close()
+
+        Dim Codes As New PRListView
+        F = Host(Codes)
+        Codes.PrimaryKeyColumn.FieldName = "Code" : Codes.PrimaryKeyColumn.DataType = SqlDbType.NVarChar
+        Codes.Columns.Add("Name", "Name", SqlDbType.NVarChar, 120)
+        Dim T As New DataTable
+        T.Columns.Add("Code", GetType(String)) : T.Columns.Add("Name", GetType(String))
+        T.Rows.Add("NL", "Netherlands") : T.Rows.Add("ZA", "South Africa")
+        Codes.Populate(T)
+        Assert.Equal("ZA", Codes.Items(1).ID)
+        Assert.Equal("South Africa", Codes.Items("*za")("Name").Value)
+        F.Close()
+    End Sub
+
+    <Fact>
     Sub ListManagerRemovesAndExportsThroughThePrompt()
         Dim M As New ListManager With {.ItemName = "Person", .ItemsName = "People", .ShowRemove = True, .ShowExport = True}
         Dim F = Host(M)
@@ -93,6 +124,14 @@ Public Class ListTests
         GroupOn.Tag = 0
         NoDialog(Sub() GroupOn.PerformClick())
         Assert.True(G.Rows.Count > 5)
+        ' Rows of one region that are not listed together still get one group row.
+        Dim U = R.AddGrid("returns", "Returns", True)
+        U.Cols.Count = 2 : U.Cols(1).DataType = GetType(Double) : U.Cols(1).UserData = C1.Win.C1FlexGrid.AggregateEnum.Sum
+        U.Rows.Count = 4
+        U.SetData(1, 0, "North") : U.SetData(2, 0, "South") : U.SetData(3, 0, "North")
+        Menu.Tag = U
+        NoDialog(Sub() GroupOn.PerformClick())
+        Assert.Equal(6, U.Rows.Count)
         Dim FN = TempFile("Quarterly.xlsx")
         If File.Exists(FN) Then File.Delete(FN)
         WithModal(Sub() R.Export("Quarterly", True),
