@@ -8,7 +8,6 @@ Public Class Script : Inherits BaseElement
 
     Sub New(ByVal mScriptContent As String, Optional ByVal strId As String = "", Optional PlaceInDocReadySection As Boolean = False, Optional ByVal sType As String = "text/javascript")
         MyBase.New(TagEnum.script, strId)
-        Dim mScript As New BaseElement(TagEnum.script) With {.Content = mScriptContent, .ID = Me.ID}
         Me.Attributes.Add("type", sType)
 
         Me.IsDocumentReadyScript = PlaceInDocReadySection
