@@ -224,12 +224,12 @@ Public Class PRCombobox
         End Function
         Public Function Add(ByVal Code As String, ByVal Text As String, Optional ByVal ImageIndex As Integer = -1) As ComboItemExt
             Dim NewItm As New ComboItemExt(Parent, New BrareNex.Libraries.ComboItem(Code, Text) With {.Image = New ComboItem.ItemImage(ImageIndex, True)})
-            Dim Index = Parent.cboData.Items.Add(NewItm.zBaseItem)
+            Parent.cboData.Items.Add(NewItm.zBaseItem)
             Return NewItm
         End Function
         Public Function Add(ByVal ID As Integer, ByVal Text As String, Optional ByVal ImageIndex As Integer = -1) As ComboItem
             Dim NewItm As New ComboItemExt(Parent, New BrareNex.Libraries.ComboItem(ID, Text) With {.Image = New ComboItem.ItemImage(ImageIndex, True)})
-            Dim Index = Parent.cboData.Items.Add(NewItm.zBaseItem)
+            Parent.cboData.Items.Add(NewItm.zBaseItem)
             Return NewItm
         End Function
         ''' <summary>
