@@ -137,10 +137,10 @@ Public Class PRComboboxButton
         ''' not in the list is ignored.
         ''' </summary>
         Public Sub Remove(ByVal itmX As BrareNex.Libraries.ComboItem)
-            Dim KeyDepartment As Integer = IndexOf(itmX)
-            If KeyDepartment >= 0 Then
-                Dim WasSelected As Boolean = Parent.mnuItems.Items(KeyDepartment).Tag Is Parent._SelectedItem
-                Parent.mnuItems.Items.RemoveAt(KeyDepartment)
+            Dim ItemIndex As Integer = IndexOf(itmX)
+            If ItemIndex >= 0 Then
+                Dim WasSelected As Boolean = Parent.mnuItems.Items(ItemIndex).Tag Is Parent._SelectedItem
+                Parent.mnuItems.Items.RemoveAt(ItemIndex)
                 If WasSelected Then Parent.DropRemovedSelection()
             End If
         End Sub
