@@ -11,7 +11,7 @@ Friend Class DateValueCell
     Public Event Changed(sender As DateValueCell)
     Public Event Changed_Operator(sender As DateValueCell)
     Public Event Changed_Value(sender As DateValueCell)
-    Public Property node As C1.Win.C1FlexGrid.Node = Nothing 'SPR3088
+    Public Property node As C1.Win.C1FlexGrid.Node = Nothing
     Private IsBusy As Boolean = False
     Const MinHeight1 As Integer = 20
     Const MinHeight2 As Integer = 41
@@ -28,7 +28,7 @@ Friend Class DateValueCell
         dtpFrom.Value = Today : dtpTo.Value = Today
         IsBusy = False
 
-        SelectedOperator = OperatorExt.Equal : 'SPR3030
+        SelectedOperator = OperatorExt.Equal
 
     End Sub
 #End Region
