@@ -15,7 +15,7 @@ Public Class ErrorBox
             AppCommon.ErrorLogging.Write(System.Diagnostics.EventLogEntryType.Error, "Application", Info.Title, Info.Exception.Message)
             If AppCommon.ErrorLogging.SuppressErrorBoxes Then Return DialogResult.OK
         End If
-        Dim Task As New DevComponents.DotNetBar.TaskDialogInfo(My.Application.Info.Title & " v" & My.Application.Info.Version.ToString(4) & " - Error", CType(7, DevComponents.DotNetBar.eTaskDialogIcon), Info.Title, "<font color=""black"">The following error has occurred:</font><br />" & Info.Exception.Message, CType(32, DevComponents.DotNetBar.eTaskDialogButton))
+        Dim Task As New DevComponents.DotNetBar.TaskDialogInfo(My.Application.Info.Title & " v" & My.Application.Info.Version.ToString(4) & " - Error", CType(7, DevComponents.DotNetBar.eTaskDialogIcon), Info.Title, "<font color=""black"">The following error has occurred:</font><br />" & Info.Exception.Message, DevComponents.DotNetBar.eTaskDialogButton.Close)
         Task.TopMost = True
         ' Only one level of inner exception is shown.
         If Info.Exception.InnerException IsNot Nothing Then

@@ -906,7 +906,7 @@ Public Class FilterEngine
             With CType(CType(Node.Row, C1.Win.C1FlexGrid.RowCol).Grid, C1.Win.C1FlexGrid.C1FlexGrid).GetCellRange(Node.Row.Index, 1).StyleNew
                 .Editor = Editor
                 .ImageAlign = C1.Win.C1FlexGrid.ImageAlignEnum.LeftCenter
-                .Display = CType(3, C1.Win.C1FlexGrid.DisplayEnum)
+                .Display = C1.Win.C1FlexGrid.DisplayEnum.ImageOnly
             End With
 
             ' Called once so the new row shows the editor's image before any change.
@@ -1011,7 +1011,7 @@ Public Class FilterEngine
             With CType(CType(Node.Row, C1.Win.C1FlexGrid.RowCol).Grid, C1.Win.C1FlexGrid.C1FlexGrid).GetCellRange(Node.Row.Index, 1).StyleNew
                 .Editor = Editor
                 .ImageAlign = C1.Win.C1FlexGrid.ImageAlignEnum.LeftCenter
-                .Display = CType(3, C1.Win.C1FlexGrid.DisplayEnum)
+                .Display = C1.Win.C1FlexGrid.DisplayEnum.ImageOnly
             End With
 
             ' Called once so the new row shows the editor's image before any change.
