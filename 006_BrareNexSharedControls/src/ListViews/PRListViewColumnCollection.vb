@@ -30,10 +30,10 @@ Namespace ListViews
             Get
                 ' Index 0 maps to grid column 1. The result is Nothing if that column's UserData
                 ' was never set.
-                Return CType(_Parent.grdData.Cols(CType(Index + 1, Integer)).UserData, PRListViewColumn)
+                Return CType(_Parent.grdData.Cols(Index + 1).UserData, PRListViewColumn)
             End Get
             Set(ByVal Value As PRListViewColumn)
-                Dim C1Col As C1.Win.C1FlexGrid.Column = _Parent.grdData.Cols(CType(Index + 1, Integer))
+                Dim C1Col As C1.Win.C1FlexGrid.Column = _Parent.grdData.Cols(Index + 1)
                 If Value IsNot Nothing AndAlso Value.C1Col IsNot Nothing AndAlso Value.C1Col IsNot C1Col Then
                     Value = CType(Value.Clone, PRListViewColumn)
                 End If
