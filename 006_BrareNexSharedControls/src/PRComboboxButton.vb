@@ -138,11 +138,7 @@ Public Class PRComboboxButton
         ''' </summary>
         Public Sub Remove(ByVal itmX As BrareNex.Libraries.ComboItem)
             Dim ItemIndex As Integer = IndexOf(itmX)
-            If ItemIndex >= 0 Then
-                Dim WasSelected As Boolean = Parent.mnuItems.Items(ItemIndex).Tag Is Parent._SelectedItem
-                Parent.mnuItems.Items.RemoveAt(ItemIndex)
-                If WasSelected Then Parent.DropRemovedSelection()
-            End If
+            If ItemIndex >= 0 Then RemoveAt(ItemIndex)
         End Sub
         Public Sub Clear()
             Parent.mnuItems.Items.Clear()
