@@ -402,7 +402,7 @@ Public Structure DateTime_Nullable
     ''' </summary>
     ''' <param name="SourceText"></param>
     ''' <param name="CustomFormat"></param>
-    ''' <param name="MaxTwoDigitYear">Pass 0 for 1900 to 1999 range, pass -10 for 20 years before and 80 years after</param>
+    ''' <param name="MaxTwoDigitYear">The last year of the two-digit-year window, or below 100 the years before this one that it ends: 0 ends it this year, -10 ten years ahead</param>
     ''' <returns></returns>
     ''' <remarks>
     ''' Comon Formats: yyyy-MM-dd  HH:mm:ss
@@ -485,12 +485,12 @@ Public Structure DateTime_Nullable
 
             'Convert 2-digit year to 4-digit year
             If year < 100 Then
-                ' Any window value below 100, zero and negatives included, is taken as an offset
-                ' from the current year; 100 or more is used directly as the last year of the
-                ' window. With -10 and current year Y the window ends at Y-10, so two-digit years
-                ' map into Y-109 to Y-10.
+                ' Any window value below 100, zero and negatives included, is taken as the number
+                ' of years before the current year that the window ends; 100 or more is used
+                ' directly as the last year of the window. With -10 and current year Y the window
+                ' ends at Y+10, so two-digit years map into Y-89 to Y+10.
                 If MaxTwoDigitYear < 100 Then
-                    MaxTwoDigitYear = Today.Value.Year + MaxTwoDigitYear
+                    MaxTwoDigitYear = Today.Value.Year - MaxTwoDigitYear
                 End If
                 year = ToFourDigitYear(year, MaxTwoDigitYear)
             End If

@@ -31,7 +31,7 @@ Imports BrareNex.Common.Extensions
         Return myString.ToString()
     End Function
 
-    Public Sub FromKey(ByVal Key As String, Optional Password As String = "password", Optional ByVal ClearFirst As Boolean = True)
+    Public Sub FromKey(ByVal Key As String, Password As String, Optional ByVal ClearFirst As Boolean = True)
         Me.FromString(GetValueFromKey(Key, Password), ClearFirst)
     End Sub
 
@@ -39,7 +39,7 @@ Imports BrareNex.Common.Extensions
         Me.FromString(BrareNex.Libraries.Security.Encryption.DecryptRijndael_FromString(Key, Password, Initializer), ClearFirst)
 
     End Sub
-    Public Function ToKey(Optional Password As String = "password") As String
+    Public Function ToKey(Password As String) As String
         Return Me.ToString().ToTripleDes(Password, "YOUR_INITIALIZER")
     End Function
     Public Function ToKey(ByVal Password As String, ByVal Initializer As String) As String

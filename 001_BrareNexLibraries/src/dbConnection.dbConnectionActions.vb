@@ -103,9 +103,10 @@ Partial Public Class dbConnection
 
                 cn = CreateConnection()
 
-                ' Timeout is 200 seconds.
-                Dim cmd As New SqlCommand(sSql, cn) : cmd.CommandTimeout = 200
-                tbl = SQLRead(cmd, "")
+                ' Timeout is 200 seconds. The command comes from the connection, so OleDb and ODBC
+                ' sources are read through their own command type.
+                Dim cmd As System.Data.Common.DbCommand = cn.CreateCommand() : cmd.CommandText = sSql : cmd.CommandTimeout = 200
+                tbl = cmd.SQLReadDS().Tables(0)
 
                 If (myObjective = ObjectiveEnum.GetFieldNames) Then
                     _FieldNames = New List(Of String)

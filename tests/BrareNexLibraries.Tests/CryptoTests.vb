@@ -26,6 +26,6 @@ Public Class CryptoTests
         Dim Rij As String = BrareNex.Libraries.Security.Encryption.EncryptRijndael_ToString("ünïcode", "k1", "iv")
         Assert.Equal("ünïcode", BrareNex.Libraries.Security.Encryption.DecryptRijndael_FromString(Rij, "k1", "iv"))
         Assert.Equal("bad", BrareNex.Libraries.Security.Encryption.DecryptRijndael_FromString(Rij, "k2", "iv", "bad"))
-        Assert.Equal("plain", BrareNex.Libraries.Security.Encryption.DecryptRijndael_FromBytes(BrareNex.Libraries.Security.Encryption.EncryptRijndael_ToBytes("plain")))
+        Assert.Equal("plain", BrareNex.Libraries.Security.Encryption.DecryptRijndael_FromBytes(BrareNex.Libraries.Security.Encryption.EncryptRijndael_ToBytes("plain", "k1"), "k1"))
     End Sub
 End Class

@@ -50,6 +50,29 @@ Public Class DataTests
 
         Assert.Equal("SELECT c.Name, SUM(o.Total) AS Total FROM Orders o LEFT OUTER JOIN Customers c ON o.CustomerID = c.ID OR o.Region = c.Region WHERE o.Total > @Min  GROUP BY c.Name  ORDER BY c.Name", Q.ToString())
         Assert.Equal("@Min", Q.ToCommand().Parameters(0).ParameterName)
+        ' A source with no join type is listed after a comma, and a cross join has no ON.
+        Dim Plain As New QueryBuilder("Orders o")
+        Plain.AddSource("Customers c")
+        Plain.AddSource("Regions r", "", JoinTypeEnum.CROSS_JOIN)
+        Assert.Equal("SELECT * FROM Orders o, Customers c CROSS JOIN Regions r", Plain.ToString())
+    End Sub
+
+    <Fact>
+    Public Sub dbConnection_ReadsAnOdbcSource()
+        Dim Db As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".db")
+        Dim Cs As String = "Driver=SQLite3;Database=" & Db
+        Try
+            Using Cn As New Odbc.OdbcConnection(Cs)
+                Cn.Open()
+                Call New Odbc.OdbcCommand("CREATE TABLE people(ID INTEGER, Name TEXT)", Cn).ExecuteNonQuery()
+                Call New Odbc.OdbcCommand("INSERT INTO people VALUES(1, 'Ada'), (2, 'Grace')", Cn).ExecuteNonQuery()
+            End Using
+            Dim Src As New dbConnection(DataSourceTypeEnum.ODBC, Cs) With {.SqlSelect = "SELECT ID, Name FROM people ORDER BY ID"}
+            Assert.Equal("Grace", Src.GetDataTable().Rows(1)("Name"))
+            Assert.Equal({"ID", "Name"}, Src.GetFieldNames())
+        Finally
+            IO.File.Delete(Db)
+        End Try
     End Sub
 
     <Fact>

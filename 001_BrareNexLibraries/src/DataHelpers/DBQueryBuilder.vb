@@ -214,13 +214,17 @@ Namespace DataHelpers
 
             Dim sB As New StringBuilder("")
             ' Only a source after the first that has a join type gets the join keyword and ON
-            ' clause. Underscores in the join type name become spaces.
+            ' clause. Underscores in the join type name become spaces. A later source with no join
+            ' type follows a comma, as in "FROM a, b".
             If Index > 0 AndAlso JoinType <> JoinTypeEnum.None Then
-                sB.AppendFormat(" {0} {1} ON ", JoinType.ToString.Replace("_", " "), Src)
+                sB.AppendFormat(" {0} {1}", JoinType.ToString.Replace("_", " "), Src)
+                ' A join with no field conditions, such as a CROSS JOIN, gets no ON.
+                If Joins.Count > 0 Then sB.Append(" ON ")
                 For aa As Integer = 0 To Joins.Count - 1
                     sB.Append(Joins(aa).ToString)
                 Next
             Else
+                If Index > 0 Then sB.Append(", ")
                 sB.Append(Src)
             End If
             Return sB.ToString

@@ -141,7 +141,7 @@ Public Class PRCrypto
 End Class
 Public Class Encryption
 #Region "TripleDES"
-    Public Shared Function EncryptTripleDes_ToBytes(ByVal Value As String, Optional ByVal Key As String = "password") As Byte()
+    Public Shared Function EncryptTripleDes_ToBytes(ByVal Value As String, ByVal Key As String) As Byte()
         Dim UE As UTF8Encoding = New UTF8Encoding
         Dim HashGen As MD5CryptoServiceProvider = New MD5CryptoServiceProvider
         Dim TDES As TripleDESCryptoServiceProvider = New TripleDESCryptoServiceProvider
@@ -176,16 +176,16 @@ Public Class Encryption
         Return BuffOut
     End Function
 
-    Public Shared Function EncryptTripleDes_ToString(ByVal Value As String, Optional ByVal Key As String = "password") As String
+    Public Shared Function EncryptTripleDes_ToString(ByVal Value As String, ByVal Key As String) As String
         Return Convert.ToBase64String(EncryptTripleDes_ToBytes(Value, Key))
 
     End Function
 
-    Public Shared Function DecryptTripleDes_FromString(ByVal CodedValue As String, Optional ByVal Key As String = "password", Optional ByVal ErrorString As String = "!ERROR!") As String
+    Public Shared Function DecryptTripleDes_FromString(ByVal CodedValue As String, ByVal Key As String, Optional ByVal ErrorString As String = "!ERROR!") As String
         Return DecryptTripleDes_FromBytes(Convert.FromBase64String(CodedValue), Key, ErrorString)
     End Function
 
-    Public Shared Function DecryptTripleDes_FromBytes(ByVal CodedValue() As Byte, Optional ByVal Key As String = "password", Optional ByVal ErrorString As String = "!ERROR!") As String
+    Public Shared Function DecryptTripleDes_FromBytes(ByVal CodedValue() As Byte, ByVal Key As String, Optional ByVal ErrorString As String = "!ERROR!") As String
         Dim UE As UTF8Encoding = New UTF8Encoding
         Dim HashGen As MD5CryptoServiceProvider = New MD5CryptoServiceProvider
         Dim TDES As TripleDESCryptoServiceProvider = New TripleDESCryptoServiceProvider
@@ -221,7 +221,7 @@ Public Class Encryption
 #End Region
 
 
-    Public Shared Function EncryptRijndael_ToBytes(ByVal plaintext As String, Optional ByVal Key As String = "password", Optional ByVal InitVector As String = "") As Byte()
+    Public Shared Function EncryptRijndael_ToBytes(ByVal plaintext As String, ByVal Key As String, Optional ByVal InitVector As String = "") As Byte()
         ' Convert the plaintext string to a byte array. 
         Dim plaintextBytes() As Byte = System.Text.Encoding.Unicode.GetBytes(plaintext)
 
@@ -243,12 +243,12 @@ Public Class Encryption
     End Function
 
 
-    Public Shared Function EncryptRijndael_ToString(ByVal plaintext As String, Optional ByVal Key As String = "password", Optional ByVal InitVector As String = "") As String
+    Public Shared Function EncryptRijndael_ToString(ByVal plaintext As String, ByVal Key As String, Optional ByVal InitVector As String = "") As String
         ' Retrieve the ciphertext string. 
         Return System.Convert.ToBase64String(EncryptRijndael_ToBytes(plaintext, Key, InitVector))
     End Function
 
-    Public Shared Function DecryptRijndael_FromBytes(ByVal encryptedBytes() As Byte, Optional ByVal Key As String = "password", Optional ByVal InitVector As String = "", Optional ByVal ErrorString As String = "!ERROR!") As String
+    Public Shared Function DecryptRijndael_FromBytes(ByVal encryptedBytes() As Byte, ByVal Key As String, Optional ByVal InitVector As String = "", Optional ByVal ErrorString As String = "!ERROR!") As String
         Try
 
 
@@ -273,7 +273,7 @@ Public Class Encryption
         End Try
     End Function
 
-    Public Shared Function DecryptRijndael_FromString(ByVal encryptedtext As String, Optional ByVal Key As String = "password", Optional ByVal InitVector As String = "", Optional ByVal ErrorString As String = "!ERROR!") As String
+    Public Shared Function DecryptRijndael_FromString(ByVal encryptedtext As String, ByVal Key As String, Optional ByVal InitVector As String = "", Optional ByVal ErrorString As String = "!ERROR!") As String
         Dim EncryptedArr() As Byte
 
         EncryptedArr = System.Convert.FromBase64String(encryptedtext)

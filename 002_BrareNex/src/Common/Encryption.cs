@@ -38,7 +38,7 @@ namespace BrareNex.Common
         //=== Encode / Decode ===//
         #region [ Encode / Decode ]
 
-        public static byte[] ToTripleDes_Bytes(string Value, string Key = "password", string IV = DefaultIV, CipherMode Cipher = CipherMode.CBC, PaddingMode Padding = PaddingMode.PKCS7, EncodingEnum Encode = EncodingEnum.UTF8)
+        public static byte[] ToTripleDes_Bytes(string Value, string Key, string IV = DefaultIV, CipherMode Cipher = CipherMode.CBC, PaddingMode Padding = PaddingMode.PKCS7, EncodingEnum Encode = EncodingEnum.UTF8)
         {
             try
             {
@@ -54,10 +54,10 @@ namespace BrareNex.Common
             catch (System.Exception ) { return new byte[0]; }
         }
 
-        public static string ToTripleDes_String(string Value, string Key = "password", string IV = DefaultIV, CipherMode Cipher = CipherMode.CBC, PaddingMode Padding = PaddingMode.PKCS7, EncodingEnum Encode = EncodingEnum.UTF8)
+        public static string ToTripleDes_String(string Value, string Key, string IV = DefaultIV, CipherMode Cipher = CipherMode.CBC, PaddingMode Padding = PaddingMode.PKCS7, EncodingEnum Encode = EncodingEnum.UTF8)
         { return Convert.ToBase64String(ToTripleDes_Bytes(Value, Key, IV, Cipher, Padding, Encode)); }
 
-        public static string FromTripleDes(byte[] EncryptedValue, string Key = "password", string IV = DefaultIV, string OnError = "!ERROR!", CipherMode Cipher = CipherMode.CBC, PaddingMode Padding = PaddingMode.PKCS7, EncodingEnum Encode = EncodingEnum.UTF8)
+        public static string FromTripleDes(byte[] EncryptedValue, string Key, string IV = DefaultIV, string OnError = "!ERROR!", CipherMode Cipher = CipherMode.CBC, PaddingMode Padding = PaddingMode.PKCS7, EncodingEnum Encode = EncodingEnum.UTF8)
         {
             try
             {
@@ -86,7 +86,7 @@ namespace BrareNex.Common
             catch (Exception ex) { return OnError.Replace("{error}", ex.Message); }
         }
 
-        public static string FromTripleDes(string EncryptedValue, string Key = "password", string IV = DefaultIV, string OnError = "!ERROR!", CipherMode Cipher = CipherMode.CBC, PaddingMode Padding = PaddingMode.PKCS7, EncodingEnum Encode = EncodingEnum.UTF8) => FromTripleDes(Convert.FromBase64String(EncryptedValue), Key, IV, OnError, Cipher, Padding, Encode);
+        public static string FromTripleDes(string EncryptedValue, string Key, string IV = DefaultIV, string OnError = "!ERROR!", CipherMode Cipher = CipherMode.CBC, PaddingMode Padding = PaddingMode.PKCS7, EncodingEnum Encode = EncodingEnum.UTF8) => FromTripleDes(Convert.FromBase64String(EncryptedValue), Key, IV, OnError, Cipher, Padding, Encode);
 
 
         //-------- AES ------------//
@@ -101,7 +101,7 @@ namespace BrareNex.Common
             return cp;
         }
         
-        public static byte[] ToAes_Bytes(string Value, string Key = "password", string IV = DefaultIV, CipherMode CipherMode = CipherMode.CBC, PaddingMode Padding = PaddingMode.PKCS7, EncodingEnum Encode = EncodingEnum.UTF8)
+        public static byte[] ToAes_Bytes(string Value, string Key, string IV = DefaultIV, CipherMode CipherMode = CipherMode.CBC, PaddingMode Padding = PaddingMode.PKCS7, EncodingEnum Encode = EncodingEnum.UTF8)
         {
             try
             {
@@ -117,10 +117,10 @@ namespace BrareNex.Common
             catch (Exception ) { return new byte[0]; }
         }
 
-        public static string ToAes_String(string Value, string Key = "password", string IV = DefaultIV, CipherMode CipherMode = CipherMode.CBC, PaddingMode Padding = PaddingMode.PKCS7, EncodingEnum Encode = EncodingEnum.UTF8)
+        public static string ToAes_String(string Value, string Key, string IV = DefaultIV, CipherMode CipherMode = CipherMode.CBC, PaddingMode Padding = PaddingMode.PKCS7, EncodingEnum Encode = EncodingEnum.UTF8)
         { return Convert.ToBase64String(ToAes_Bytes(Value, Key, IV, CipherMode, Padding, Encode)); }
 
-        public static string FromAes(byte[] EncryptedValue, string Key = "password", string IV = DefaultIV, string OnError = "!ERROR!", CipherMode CipherMode = CipherMode.CBC, PaddingMode Padding = PaddingMode.PKCS7, EncodingEnum Encode = EncodingEnum.UTF8)
+        public static string FromAes(byte[] EncryptedValue, string Key, string IV = DefaultIV, string OnError = "!ERROR!", CipherMode CipherMode = CipherMode.CBC, PaddingMode Padding = PaddingMode.PKCS7, EncodingEnum Encode = EncodingEnum.UTF8)
         {
             try
             {
@@ -135,7 +135,7 @@ namespace BrareNex.Common
             catch (Exception ex) { return OnError.Replace("{error}", ex.Message); }
         }
 
-        public static string FromAes(string EncryptedValue, string Key = "password", string IV = DefaultIV, string OnError = "!ERROR!", CipherMode CipherMode = CipherMode.CBC, PaddingMode Padding = PaddingMode.PKCS7, EncodingEnum Encode = EncodingEnum.UTF8) => FromAes(Convert.FromBase64String(EncryptedValue), Key, IV, OnError, CipherMode, Padding, Encode);
+        public static string FromAes(string EncryptedValue, string Key, string IV = DefaultIV, string OnError = "!ERROR!", CipherMode CipherMode = CipherMode.CBC, PaddingMode Padding = PaddingMode.PKCS7, EncodingEnum Encode = EncodingEnum.UTF8) => FromAes(Convert.FromBase64String(EncryptedValue), Key, IV, OnError, CipherMode, Padding, Encode);
 
 
         public static string Encrypt(string Value, string Key, string IV, EncryptionEnum Mode = EncryptionEnum.AES_CBC, EncodingEnum Encode = EncodingEnum.UTF8)

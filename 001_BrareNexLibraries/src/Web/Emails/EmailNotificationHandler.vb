@@ -280,8 +280,10 @@ Namespace Web.Emails
 					Task.Delay(100).ContinueWith(Sub(t) SendAsync(Info, False))
 				Else
 					RemoveHandler MailClient.SendCompleted, AddressOf MailClient_SendAsyncCompleted
-					' The client is disposed once the last batch completes.
+					' The client is disposed once the last batch completes, and a later send makes a
+					' new one.
 					MailClient.Dispose()
+					MailClient = Nothing
 				End If
 			Catch ex As Exception
 				' sink error
