@@ -73,6 +73,10 @@ Public Class DialogTests
                   End Sub)
         Assert.Equal("<a href=""http://example.org"">http://example.org</a>", Link)
         Assert.True(Owner.Enabled)
+        ' An existing link opens with its address, target, tooltip and text, and OK keeps them.
+        Dim Old As String = "<a href=""http://example.org/a"" target = ""_blank"" title=""Home page"">Home</a>"
+        WithModal(Sub() Link = TextEditors.Html_Hyperlink.PromptForLink(Old), Sub(Dlg) Press(Dlg, "Ok"))
+        Assert.Equal(Old, Link)
         Owner.Close()
     End Sub
 

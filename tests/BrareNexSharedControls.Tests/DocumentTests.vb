@@ -100,6 +100,26 @@ Public Class DocumentTests
     End Sub
 
     <Fact>
+    Sub AttachmentBrowserShowsAndKeepsAListedDocumentsDetails()
+        Dim Statuses As New DataTable
+        Statuses.Columns.Add("ID", GetType(Integer)) : Statuses.Columns.Add("Description", GetType(String))
+        Statuses.Rows.Add(1, "Active")
+        Dim Stored As New DataTable
+        For Each C In {"DocumentID", "DocumentName", "Filename", "FileType", "FileSize", "dtmUpdated", "StatusID", "Notes"}
+            Stored.Columns.Add(C, If(C = "dtmUpdated", GetType(Date), If(C.EndsWith("ID") OrElse C = "FileSize", GetType(Integer), GetType(String))))
+        Next
+        Stored.Rows.Add(12, "Budget", "budget.txt", "txt", 2048, Now, 1, "Second draft")
+
+        Dim A As New AttachmentBrowser
+        Dim F = Host(A, 700, 500)
+        A.Init(Statuses, m_fldDesc:="Notes")
+        A.Populate(Stored)
+        Assert.Equal("Second draft", Part(Of Control)(A, "txtDescription").Text)
+        Assert.Equal("txt", A.SelectedDocument.FileType)
+        F.Close()
+    End Sub
+
+    <Fact>
     Sub HtmlEditorsTurnPlainTextIntoHtml()
         Dim E As New HtmlEditor
         Dim F = Host(E)

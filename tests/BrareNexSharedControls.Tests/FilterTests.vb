@@ -46,7 +46,10 @@ Public Class FilterTests
         Status.FieldValues.ItemByValue(3).Checked = False
         Dim Name As New FilterField(FilterFieldTypeEnum.Custom) With {.FieldName = "Name", .DataType = SqlDbType.VarChar, .Text = "Name"}
         E.Fields.Add(Name)
-        Name.FieldValues.Add("O'Brien", FilterEngines.FilterFieldValueTypes.OperatorTypeEnum.s_Contains)
+        Dim Contains = Name.FieldValues.Add("O'Brien", FilterEngines.FilterFieldValueTypes.OperatorTypeEnum.s_Contains)
+        ' Its editor shows the text and operator that the filter applies.
+        Assert.Equal("O'Brien", Part(Of Control)(Contains.Node.CustomControl, "txtData").Text)
+        Assert.Equal(FilterEngines.FilterFieldValueTypes.OperatorTypeEnum.s_Contains, Part(Of OperatorSelector)(Contains.Node.CustomControl, "OperatorSelector1").ToOperatorEnum())
         Assert.Equal("((StatusID IN (-1, 5, 7))) AND ((Name LIKE '%O''Brien%'))", E.BuildSQL())
         Dim Params As DataFields = Nothing
         Assert.Equal("((StatusID IN (-1, 5, 7))) AND ((Name LIKE @Name_0))", E.BuildSQL(Params))
@@ -59,6 +62,12 @@ Public Class FilterTests
         Codes.Rows.Add("N", "North") : Codes.Rows.Add("O'S", "Outer South")
         Region.PopulateValues(Codes, "Code", "Name")
         Assert.Equal("((Region IN ('-', 'N', 'O''S')))", Region.BuildSQL())
+        ' A new date condition starts as "Is on" today, which covers the whole day of a date-time column.
+        Dim Due As New FilterField(FilterFieldTypeEnum.Custom) With {.FieldName = "Due", .DataType = SqlDbType.DateTime, .Text = "Due"}
+        E.Fields.Add(Due)
+        Due.FieldValues.AddDateRange()
+        Dim Day As String = Today.ToString("yyyyMMdd 00:00:00.000")
+        Assert.Equal("(((Due >= '" & Day & "') AND (Due < DATEADD(day, 1, '" & Day & "'))))", Due.BuildSQL())
         F.Close()
     End Sub
 

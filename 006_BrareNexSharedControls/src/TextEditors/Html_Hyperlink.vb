@@ -34,17 +34,34 @@ Public Class Html_Hyperlink
             Return html
         End Get
         Set(value As String)
-            ' Only the text between the first ">" and the next "</" is kept, and it goes into the
-            ' address box. For example, "<a href=""x"">Home</a>" gives "Home". Without a "</"
-            ' after that ">", the rest of the text is kept.
+            ' Only the text between the first ">" and the next "</" is kept. For a link, such as
+            ' "<a href=""x"" title=""t"">Home</a>", it is the display text ("Home"), and the href,
+            ' title and target fill their boxes; other text goes into the address box. Without a
+            ' "</" after that ">", the rest of the text is kept.
             value = value.Trim
             Dim pos As Integer = value.IndexOf(">") + 1
+            Dim tag As String = value.Substring(0, pos)
             Dim item As String = value.Substring(pos)
             pos = item.IndexOf("</")
             If pos < 0 Then pos = item.Length
-            txtAddress.SetValue(item.Substring(0, pos))
+            If tag.StartsWith("<a ", StringComparison.OrdinalIgnoreCase) Then
+                txtDisplayText.SetValue(item.Substring(0, pos))
+                txtTooltip.SetValue(LinkAttribute(tag, "title"))
+                cboTarget.SelectedIndex = Math.Max(0, cboTarget.Items.IndexOf(LinkAttribute(tag, "target")))
+                txtAddress.SetValue(LinkAttribute(tag, "href"))
+            Else
+                txtAddress.SetValue(item.Substring(0, pos))
+            End If
         End Set
     End Property
+
+    ''' <summary>
+    ''' The value of a Name="..." attribute in an opening tag, or "" when it has none.
+    ''' </summary>
+    Private Shared Function LinkAttribute(ByVal Tag As String, ByVal Name As String) As String
+        Return System.Text.RegularExpressions.Regex.Match(Tag, "\b" & Name & "\s*=\s*""([^""]*)""",
+                                                          System.Text.RegularExpressions.RegexOptions.IgnoreCase).Groups(1).Value
+    End Function
 
     Private Sub btnOk_Click(sender As System.Object, e As System.EventArgs) Handles btnOk.Click
         DialogResult = DialogResult.OK

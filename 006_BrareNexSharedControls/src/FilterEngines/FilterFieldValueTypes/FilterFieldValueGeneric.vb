@@ -183,7 +183,10 @@ Namespace FilterEngines.FilterFieldValueTypes
       ElseIf IsDBNull(_Value2) Then
         ReturnStr = String.Format("({0} >= @Value1)", Me.FilterField.FieldName)
       Else
-        If Value1 = Value2 Then
+        If Value1 = Value2 AndAlso TypeOf _Value1 Is Date Then
+          ' One date ("Is on") covers that whole day, whatever the time of day in the column.
+          ReturnStr = String.Format("(({0} >= @Value1) AND ({0} < DATEADD(day, 1, @Value1)))", Me.FilterField.FieldName)
+        ElseIf Value1 = Value2 Then
           ReturnStr = String.Format("({0} = @Value1)", Me.FilterField.FieldName)
         Else
           ReturnStr = String.Format("(({0} >= @Value1) AND ({0} <= @Value2))", Me.FilterField.FieldName)

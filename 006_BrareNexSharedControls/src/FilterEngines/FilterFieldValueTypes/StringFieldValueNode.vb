@@ -12,6 +12,13 @@ Public Class StringFieldValueNode
   Public Sub New(ByVal fieldValue As FilterFieldValueText)
     Me.New()
 
+    ' The box and the selector show the value's own text and operator. They are set while FldVal
+    ' is still Nothing, so trying each operator writes nothing back.
+    Me.txtData.Text = CStr(fieldValue.Value)
+    For Each Op As OperatorExt In OperatorExt.GetOperators(SqlDbType.VarChar)
+      Me.OperatorSelector1.SelectedOperator = Op
+      If Me.OperatorSelector1.ToOperatorEnum = fieldValue.Operator Then Exit For
+    Next
     Me.FldVal = fieldValue
 
   End Sub
