@@ -1,5 +1,3 @@
-Imports System.Data.SqlClient
-
 Partial Public Class dbConnection
     ''' <summary>
     ''' Runs reads for one dbConnection and keeps the last column-name list and table in fields.

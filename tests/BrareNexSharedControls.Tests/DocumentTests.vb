@@ -2,6 +2,14 @@ Imports BrareNex.Libraries
 
 Public Class DocumentTests
 
+    ''' <summary> The status lookup that AttachmentBrowser.Init takes. </summary>
+    Private Shared Function Statuses() As DataTable
+        Dim T As New DataTable
+        T.Columns.Add("ID", GetType(Integer)) : T.Columns.Add("Description", GetType(String))
+        T.Rows.Add(1, "Active")
+        Return T
+    End Function
+
     ''' <summary>
     ''' Types a path into Mono's file dialog and presses its button (Open or Save).
     ''' </summary>
@@ -57,9 +65,6 @@ Public Class DocumentTests
 
     <Fact>
     Sub AttachmentBrowserAddsALoadedDocument()
-        Dim Statuses As New DataTable
-        Statuses.Columns.Add("ID", GetType(Integer)) : Statuses.Columns.Add("Description", GetType(String))
-        Statuses.Rows.Add(1, "Active")
         Dim Types As New DataTable
         Types.Columns.Add("TypeID", GetType(Integer)) : Types.Columns.Add("TypeName", GetType(String)) : Types.Columns.Add("Ext", GetType(String))
         Types.Rows.Add(0, "Other", "") : Types.Rows.Add(4, "Text file", "txt")
@@ -70,7 +75,7 @@ Public Class DocumentTests
 
         Dim A As New AttachmentBrowser
         Dim F = Host(A, 700, 500)
-        A.Init(Statuses)
+        A.Init(Statuses())
         A.InitLookup_Type(Types, "TypeID", "TypeName", "Ext")
         Dim Saved As DocumentBase = Nothing
         AddHandler A.OnSave, Sub(s As AttachmentBrowser, ByRef e As AttachmentBrowser.AttachmentBrowserSaveEventArgs)
@@ -101,9 +106,6 @@ Public Class DocumentTests
 
     <Fact>
     Sub AttachmentBrowserShowsAndKeepsAListedDocumentsDetails()
-        Dim Statuses As New DataTable
-        Statuses.Columns.Add("ID", GetType(Integer)) : Statuses.Columns.Add("Description", GetType(String))
-        Statuses.Rows.Add(1, "Active")
         Dim Stored As New DataTable
         For Each C In {"DocumentID", "DocumentName", "Filename", "FileType", "FileSize", "dtmUpdated", "StatusID", "Notes"}
             Stored.Columns.Add(C, If(C = "dtmUpdated", GetType(Date), If(C.EndsWith("ID") OrElse C = "FileSize", GetType(Integer), GetType(String))))
@@ -112,7 +114,7 @@ Public Class DocumentTests
 
         Dim A As New AttachmentBrowser
         Dim F = Host(A, 700, 500)
-        A.Init(Statuses, m_fldDesc:="Notes")
+        A.Init(Statuses(), m_fldDesc:="Notes")
         A.Populate(Stored)
         Assert.Equal("Second draft", Part(Of Control)(A, "txtDescription").Text)
         Assert.Equal("txt", A.SelectedDocument.FileType)
