@@ -70,8 +70,10 @@ namespace BrareNex.ServerAgent.Tests
         public static void WaitFor(Func<bool> Done, int Seconds = 20)
         {
             var Until = DateTime.Now.AddSeconds(Seconds);
-            while (!Done() && DateTime.Now < Until) { Application.DoEvents(); Thread.Sleep(50); }
-            Xunit.Assert.True(Done(), "timed out");
+            // A poll that reads a file while the program is rewriting it counts as not done yet.
+            Func<bool> Poll = () => { try { return Done(); } catch (Exception e) when (e is IOException || e is System.Xml.XmlException) { return false; } };
+            while (!Poll() && DateTime.Now < Until) { Application.DoEvents(); Thread.Sleep(50); }
+            Xunit.Assert.True(Poll(), "timed out");
         }
     }
 }
